@@ -9,7 +9,7 @@ Imports VectorDraw.Professional.Control
 Imports VectorDraw.Professional.ActionUtilities
 Imports VectorDraw.Professional.CommandActions
 Imports System.IO
-Imports VELLEVIO564.RWPDLL
+Imports RWP564.RWPDLL
 
 Partial Public Class FrmMain
     Inherits System.Windows.Forms.Form

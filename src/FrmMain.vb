@@ -41,6 +41,7 @@ Partial Public Class FrmMain
            PRIV_Busy = True
            If e.KeyCode = Keys.Escape Then
                'user pressed ESC
+               GLB_EscPressed = True
            ElseIf e.KeyCode = Keys.Left Or e.KeyCode = Keys.Right Or e.KeyCode = Keys.Up Or e.KeyCode = Keys.Down Then
                GLB_Modified = True
                '

@@ -4,7 +4,7 @@ Imports System.Text.RegularExpressions
 Imports System.Threading
 Imports DevExpress.Utils
 Imports DevExpress.XtraEditors
-Imports VELLEVIO564.RWPDLL
+Imports RWP564.RWPDLL
 Imports VectorDraw.Actions
 Imports VectorDraw.Professional.Actions
 Imports VectorDraw.Professional.Constants

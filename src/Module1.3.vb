@@ -238,7 +238,7 @@ Partial Module Module1
                     ' The step is worked out only when the cursor angle has changed, from the
                     ' previous and the current angle.
                     If cur_angle <> last_angle Then
-                        delta_angle = DegreesToRadians(VELLEVIO564.RWPDLL.GetOffsetFromAngles(last_angle, cur_angle, 0, 45))
+                        delta_angle = DegreesToRadians(RWP564.RWPDLL.GetOffsetFromAngles(last_angle, cur_angle, 0, 45))
                         Using rotate_matrix As New Matrix()
                             rotate_matrix.TranslateMatrix(-1 * mid_point)
                             rotate_matrix.RotateZMatrix(delta_angle)
@@ -307,7 +307,7 @@ Partial Module Module1
                         cur_angle = CDbl(Decimal.Round(CDec(RadiansToDegrees(vd_insert.Rotation)), 6, MidpointRounding.AwayFromZero))
                         ' cur_angle is read from the insert, which is only updated after the loop.
                         ' So each repeat turns the rectangle by the same step_angle again.
-                        step_angle = VELLEVIO564.RWPDLL.RotateToNextDegreeValue(cur_angle, rotate_degrees) - cur_angle
+                        step_angle = RWP564.RWPDLL.RotateToNextDegreeValue(cur_angle, rotate_degrees) - cur_angle
                         Using rotate_matrix As New Matrix()
                             rotate_matrix.TranslateMatrix(-1 * mid_point)
                             rotate_matrix.RotateZMatrix(DegreesToRadians(step_angle))

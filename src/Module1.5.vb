@@ -13,7 +13,7 @@ Imports VectorDraw.Professional.vdObjects
 Imports VectorDraw.Professional.vdPrimaries
 Imports VectorDraw.Render
 Imports VectorDraw.Serialize
-Imports VELLEVIO564.RWPDLL
+Imports RWP564.RWPDLL
 
 Partial Module Module1
 
@@ -383,7 +383,7 @@ Partial Module Module1
     ''' -1. For a dimension, grip 2 also gives -1.
     ''' </summary>
     Public Function GetVDObjectGripIndex(ByRef vd_pro As VectorDrawBaseControl, _
-                                         ByRef vd_figure As vdFigures.vdFigure, _
+                                         ByRef vd_figure As vdPrimaries.vdFigure, _
                                          ByVal X As Double, _
                                          ByVal Y As Double) As Integer
         Dim grip_index As Integer
@@ -448,7 +448,7 @@ Partial Module Module1
 
                             Case 1 'object is sub-component of textbox figure and is the default line of text 
 
-                                dim_box_value = CType(.Item(i), vdFigures.vdFigure).Handle.ToString
+                                dim_box_value = CType(.Item(i), vdPrimaries.vdFigure).Handle.ToString
 
                             Case Else 'object is sub-component of a dimension box that has a leader line
 

@@ -424,7 +424,7 @@ Module Module1
         '* 0 = no button, 1=left, 2=right
 
         Dim mouse_button As Integer
-        Dim buttons As System.Windows.Forms.MouseButtons = Control.MouseButtons
+        Dim buttons As System.Windows.Forms.MouseButtons = System.Windows.Forms.Control.MouseButtons
 
         ' When both buttons are held, left is reported.
         If buttons.HasFlag(System.Windows.Forms.MouseButtons.Left) Then

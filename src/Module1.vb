@@ -16,12 +16,6 @@ Imports RWP564.RWPDLL
 
 Partial Module Module1
 
-    <DllImport("user32.dll", EntryPoint:="GetAsyncKeyState")>
-    Public Function GetAsyncKeyState(ByVal vKey As Keys) As Short
-    End Function
-
-    Declare Function SetWindowLongPtr Lib "user32" Alias "SetWindowLongPtrA" (ByVal hWnd As Integer, ByVal nIndex As WindowLongFlags, ByVal dwNewLong As Integer) As Integer
-    Declare Function GetTickCount Lib "kernel32" () As Int32
 
     Public Sub Main()
 
