@@ -5,13 +5,19 @@ Imports System.Reflection
 ''' through its own entry point with this process's Name=Value arguments, as the parent starts it.
 ''' Arguments of its own, which the program passes over:
 '''   TestLog=file    every message box (caption and text) and every "log" step is appended to it;
-'''   TestSteps=a|b   steps run one at a time once [Sub Startup] Completed=1 is in the results file:
-'''     click Name            PerformClick on a control or tool strip item of the newest form
-'''     set Name.Prop=Value   sets a property (Text, SelectedIndex, Checked ...) by reflection
-'''     log Name.Prop         appends "Name.Prop=value" ("Form.Text" reads the form itself)
+'''   TestSteps=a|b   steps run one at a time once [Sub Startup] Completed=1 is in the results file.
+'''     A path starts at a field of the newest form ("Form" is the form itself) or at a global of
+'''     the program's modules (GLB_PaperObject), then follows properties and fields (.A.B), and
+'''     Item(...) or Find(...)-like members with one text argument (Layers.FindName(WALLS_1)).
+'''     click Path            PerformClick on a button or tool strip item
+'''     set Path=Value        sets a property or field (Text, SelectedIndex, Checked ...)
+'''     log Path              appends "Path=value"
 '''     answer Yes            the answer for the next message box (default: its first button)
-'''     file Path             types Path into the open file dialog and opens it
-'''     call Name arg ...     calls a Module1 procedure or a form's method with text arguments
+'''     file FilePath         types FilePath into the open file dialog and opens it
+'''     call Path arg ...     calls a method (a form's or a module's, public or not) with text arguments
+'''     key Path Keys         raises the control's key down and key up for the key (Keys names)
+'''     wheel Path Delta      raises the control's mouse wheel at its centre
+'''     snap Path File        saves a picture of the control to File (PNG)
 '''     close                 closes the newest form
 ''' A step that opens a modal form lets the next steps act on that form while it is open.
 ''' </summary>
@@ -84,19 +90,23 @@ Public Module HostProgram
     Private Sub RunStep(ByVal a_step As String, ByVal top As Form)
         Dim verb As String = a_step.Split(" "c)(0).ToLowerInvariant
         Dim rest As String = a_step.Substring(verb.Length).Trim
+        Dim words() As String = rest.Split(" "c)
         Select Case verb
             Case "click"
-                Dim target As Object = FindMember(top, rest)
+                Dim target As Object = Resolve(top, rest)
                 If TypeOf target Is ToolStripItem Then CType(target, ToolStripItem).PerformClick() Else CType(target, Button).PerformClick()
             Case "set"
-                Dim name_prop() As String = rest.Substring(0, rest.IndexOf("="c)).Split("."c)
-                Dim target As Object = If(name_prop(0) = "Form", top, FindMember(top, name_prop(0)))
-                Dim prop As PropertyInfo = target.GetType.GetProperty(name_prop(1))
-                prop.SetValue(target, Convert.ChangeType(rest.Substring(rest.IndexOf("="c) + 1), prop.PropertyType, Globalization.CultureInfo.InvariantCulture))
+                Dim path As String = rest.Substring(0, rest.IndexOf("="c))
+                Dim owner As Object = Resolve(top, path.Substring(0, Math.Max(0, path.LastIndexOf("."c))))
+                Dim member As MemberInfo = FindMember(owner, path.Substring(path.LastIndexOf("."c) + 1))
+                Dim value As String = rest.Substring(rest.IndexOf("="c) + 1)
+                If TypeOf member Is PropertyInfo Then
+                    CType(member, PropertyInfo).SetValue(owner, ToType(value, CType(member, PropertyInfo).PropertyType))
+                Else
+                    CType(member, FieldInfo).SetValue(owner, ToType(value, CType(member, FieldInfo).FieldType))
+                End If
             Case "log"
-                Dim name_prop() As String = rest.Split("."c)
-                Dim target As Object = If(name_prop(0) = "Form", top, FindMember(top, name_prop(0)))
-                Log(rest & "=" & CStr(target.GetType.GetProperty(name_prop(1)).GetValue(target)))
+                Log(rest & "=" & Convert.ToString(Resolve(top, rest), Globalization.CultureInfo.InvariantCulture))
             Case "answer"
                 PRV_Answers.Enqueue(rest)
             Case "file"
@@ -104,34 +114,86 @@ Public Module HostProgram
                 CType(GetType(FileDialog).GetField("fileNameComboBox", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dialog), ComboBox).Text = rest
                 CType(GetType(FileDialog).GetField("openSaveButton", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dialog), Button).PerformClick()
             Case "call"
-                Dim parts() As String = rest.Split(" "c)
-                Dim method As MethodInfo = top.GetType.GetMethod(parts(0), BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic)
-                Dim target As Object = top
-                If method Is Nothing Then
-                    method = GetType(RenneVan.FrmMain).Assembly.GetType("RenneVan.Module1").GetMethod(parts(0))
-                    target = Nothing
+                Dim owner As Object = Nothing
+                Dim method As MethodInfo = Nothing
+                If words(0).Contains(".") Then
+                    owner = Resolve(top, words(0).Substring(0, words(0).LastIndexOf("."c)))
+                    method = owner.GetType.GetMethod(words(0).Substring(words(0).LastIndexOf("."c) + 1), AllMembers Or BindingFlags.Instance)
+                Else
+                    method = top.GetType.GetMethod(words(0), AllMembers Or BindingFlags.Instance)
+                    owner = top
+                    If method Is Nothing Then method = ModuleType("Module1").GetMethod(words(0), AllMembers Or BindingFlags.Static)
                 End If
-                Dim values As New List(Of Object)
                 Dim params() As ParameterInfo = method.GetParameters
+                Dim values(params.Length - 1) As Object
                 For i As Integer = 0 To params.Length - 1
                     Dim param_type As Type = If(params(i).ParameterType.IsByRef, params(i).ParameterType.GetElementType, params(i).ParameterType)
-                    If i + 1 < parts.Length Then
-                        values.Add(Convert.ChangeType(parts(i + 1), param_type, Globalization.CultureInfo.InvariantCulture))
-                    Else
-                        values.Add(If(params(i).HasDefaultValue, params(i).DefaultValue, Nothing))
-                    End If
+                    values(i) = If(i + 1 < words.Length, ToType(words(i + 1), param_type), If(params(i).HasDefaultValue, params(i).DefaultValue, Nothing))
                 Next
-                method.Invoke(target, values.ToArray)
+                Log(rest & " returned " & Convert.ToString(method.Invoke(If(method.IsStatic, Nothing, owner), values), Globalization.CultureInfo.InvariantCulture))
+            Case "key"
+                Dim control As Control = CType(Resolve(top, words(0)), Control)
+                Dim key_args As New KeyEventArgs(CType([Enum].Parse(GetType(Keys), words(1)), Keys))
+                GetType(Control).GetMethod("OnKeyDown", AllMembers Or BindingFlags.Instance).Invoke(control, New Object() {key_args})
+                GetType(Control).GetMethod("OnKeyUp", AllMembers Or BindingFlags.Instance).Invoke(control, New Object() {key_args})
+            Case "wheel"
+                Dim control As Control = CType(Resolve(top, words(0)), Control)
+                Dim wheel_args As New MouseEventArgs(MouseButtons.None, 0, control.Width \ 2, control.Height \ 2, CInt(words(1)))
+                GetType(Control).GetMethod("OnMouseWheel", AllMembers Or BindingFlags.Instance).Invoke(control, New Object() {wheel_args})
+            Case "snap"
+                Dim control As Control = CType(Resolve(top, words(0)), Control)
+                Using picture As New Drawing.Bitmap(control.Width, control.Height)
+                    control.DrawToBitmap(picture, New Drawing.Rectangle(0, 0, control.Width, control.Height))
+                    picture.Save(words(1), Drawing.Imaging.ImageFormat.Png)
+                End Using
             Case "close"
                 top.Close()
         End Select
     End Sub
 
-    'A control or tool strip item of the form, by its field name.
-    Private Function FindMember(ByVal owner As Form, ByVal name As String) As Object
-        Dim field As FieldInfo = owner.GetType.GetField("_" & name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public)
-        If field Is Nothing Then field = owner.GetType.GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public)
-        Return field.GetValue(owner)
+    Private Const AllMembers As BindingFlags = BindingFlags.Public Or BindingFlags.NonPublic
+
+    Private Function ModuleType(ByVal name As String) As Type
+        Return GetType(RenneVan.FrmMain).Assembly.GetType("RenneVan." & name)
+    End Function
+
+    Private Function ToType(ByVal value As String, ByVal target As Type) As Object
+        If target.IsEnum Then Return [Enum].Parse(target, value)
+        Return Convert.ChangeType(value, target, Globalization.CultureInfo.InvariantCulture)
+    End Function
+
+    'A property or field of the object by name (a form's controls are fields; WithEvents ones are properties).
+    Private Function FindMember(ByVal owner As Object, ByVal name As String) As MemberInfo
+        Dim owner_type As Type = If(TypeOf owner Is Type, CType(owner, Type), owner.GetType)
+        Dim flags As BindingFlags = AllMembers Or BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.IgnoreCase
+        Return If(CType(owner_type.GetProperty(name, flags, Nothing, Nothing, Type.EmptyTypes, Nothing), MemberInfo), owner_type.GetField(name, flags))
+    End Function
+
+    'The object at the path: from the form, or from a global of the program's modules.
+    Private Function Resolve(ByVal top As Form, ByVal path As String) As Object
+        Dim current As Object = top
+        If path = "" Then Return current
+        Dim parts() As String = path.Split("."c)
+        Dim first As Integer = 0
+        If parts(0) = "Form" Then
+            first = 1
+        ElseIf FindMember(top, parts(0)) Is Nothing Then
+            current = ModuleType("Declare_Module")
+        End If
+        For i As Integer = first To parts.Length - 1
+            Dim part As String = parts(i)
+            If part.EndsWith(")") Then
+                Dim name As String = part.Substring(0, part.IndexOf("("c))
+                Dim argument As String = part.Substring(part.IndexOf("("c) + 1).TrimEnd(")"c)
+                Dim method As MethodInfo = Array.Find(current.GetType.GetMethods, Function(m) m.Name = name AndAlso m.GetParameters.Length = 1)
+                current = method.Invoke(current, New Object() {ToType(argument, method.GetParameters(0).ParameterType)})
+            Else
+                Dim member As MemberInfo = FindMember(current, part)
+                Dim instance As Object = If(TypeOf current Is Type, Nothing, current)
+                current = If(TypeOf member Is PropertyInfo, CType(member, PropertyInfo).GetValue(instance), CType(member, FieldInfo).GetValue(instance))
+            End If
+        Next
+        Return current
     End Function
 
 End Module
