@@ -374,11 +374,12 @@ Partial Module Module1
 
                 ' The conversion path always ends here, even after a failed load or conversion. So
                 ' "Completed" is written whether or not it worked, and the label setup further
-                ' down never runs for this mode.
-                FrmMain.Close()
+                ' down never runs for this mode. Close comes last: FrmMain after it is a new form,
+                ' and DoEvents after it takes the message that ends the program.
                 iniFileResults.WriteString("Sub Startup", "Completed", "1", "")
                 Application.DoEvents()
                 FrmMain.PanelMainCover.Visible = False
+                FrmMain.Close()
                 Exit Sub
             End If
 

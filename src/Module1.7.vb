@@ -97,13 +97,13 @@ Partial Module Module1
                 ret_pagewidth = new_page_width
                 ret_pageheight = new_page_height
 
-                ' A proportion of 0 keeps the rotated size. Below 1 the height becomes width ×
-                ' proportion, so 800 × 0.75 gives 600. Above 1 the width becomes height ×
-                ' proportion. Exactly 1 squares both sides to the larger one.
+                ' A proportion of 0 keeps the rotated size. Below or above 1 the width becomes
+                ' height × proportion, so 1224 × 0.75 gives 918 (the caller's scale is taken from
+                ' the heights). Exactly 1 squares both sides to the larger one.
                 If final_proportion <> 0 Then
                     If CSng(ret_pagewidth / ret_pageheight) <> final_proportion Then
                         If final_proportion < 1.0 Then
-                            ret_pageheight = CInt(ret_pagewidth * final_proportion)
+                            ret_pagewidth = CInt(ret_pageheight * final_proportion)
                         ElseIf final_proportion > 1.0 Then
                             ret_pagewidth = CInt(ret_pageheight * final_proportion)
                         Else
@@ -408,9 +408,9 @@ Partial Module Module1
                 Return "Error extracting the PDF page."
             End If
             ' The page's own rotation is cleared first so that only the insert's rotation is
-            ' applied by AdjustPDFPageInFile.
+            ' applied by AdjustPDFPageInFile. The extracted file holds the page as its page 1.
             If orig_pdf_rotation <> 0 Then
-                SetPDFPageRotationInFile(temp_filepath, GLB_SourceImagePageNumber, 0)
+                SetPDFPageRotationInFile(temp_filepath, 1, 0)
             End If
             img_rotation = RadiansToDegrees(GLB_BackgroundImageInsert.Rotation)
             ' Pivot index 0 rotates about the page centre.

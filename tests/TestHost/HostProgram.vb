@@ -6,6 +6,8 @@ Imports System.Reflection
 ''' Arguments of its own, which the program passes over:
 '''   TestLog=file    every message box (caption and text) and every "log" step is appended to it;
 '''   TestSteps=a|b   steps run one at a time once [Sub Startup] Completed=1 is in the results file.
+'''   TestStepsAt=Path~Text   the steps start instead once the value at Path contains Text, so they can
+'''                   act while the start still runs (LabelProgress.Text~Rebuilding).
 '''     A path starts at a field of the newest form ("Form" is the form itself) or at a global of
 '''     the program's modules (GLB_PaperObject), then follows properties and fields (.A.B), and
 '''     Item(...) or Find(...)-like members with one text argument (Layers.FindName(WALLS_1)).
@@ -18,6 +20,12 @@ Imports System.Reflection
 '''     key Path Keys         raises the control's key down and key up for the key (Keys names)
 '''     wheel Path Delta      raises the control's mouse wheel at its centre
 '''     snap Path File        saves a picture of the control to File (PNG)
+'''     drag Path X1 Y1 X2 Y2 Ms [Key]   a real drag by xdotool over the control or tool strip item: the
+'''                           left button goes down at pixel X1,Y1 (Key held, an xdotool key name), the
+'''                           pointer moves to X2,Y2 in ten steps over Ms milliseconds (pausing 200 ms
+'''                           after the press and before the release when it moves) and the button
+'''                           comes up; the program's loops on the button and key state see it. At one
+'''                           point it is a click held Ms milliseconds.
 '''     close                 closes the newest form
 ''' A step that opens a modal form lets the next steps act on that form while it is open.
 ''' </summary>
@@ -25,6 +33,7 @@ Public Module HostProgram
 
     Private PRV_Log As String = ""
     Private PRV_Results As String = ""
+    Private PRV_StepsAt As String = ""
     Private PRV_Steps As New Queue(Of String)
     Private PRV_Answers As New Queue(Of String)
     Private PRV_FormsAtStep As New Stack(Of Integer)
@@ -42,6 +51,7 @@ Public Module HostProgram
                 Case "testlog" : PRV_Log = value
                 Case "teststeps" : Array.ForEach(value.Split("|"c), Sub(s) PRV_Steps.Enqueue(s.Trim))
                 Case "appresultsfilepath" : PRV_Results = value
+                Case "teststepsat" : PRV_StepsAt = value
             End Select
         Next
         PRV_Timer.Start()
@@ -72,19 +82,27 @@ Public Module HostProgram
         End If
         If PRV_Steps.Count = 0 Then Exit Sub
         If Not PRV_Started Then
-            PRV_Started = File.Exists(PRV_Results) AndAlso New RenneVan.IniFile(PRV_Results).GetInteger("Sub Startup", "Completed", 0) = 1
+            If PRV_StepsAt > "" Then
+                PRV_Started = Convert.ToString(Resolve(top, PRV_StepsAt.Split("~"c)(0))).Contains(PRV_StepsAt.Split("~"c)(1))
+            Else
+                PRV_Started = File.Exists(PRV_Results) AndAlso New RenneVan.IniFile(PRV_Results).GetInteger("Sub Startup", "Completed", 0) = 1
+            End If
             If Not PRV_Started Then Exit Sub
         End If
         'While a step is still running, only a form that it opened lets the next step go.
         If PRV_FormsAtStep.Count > 0 AndAlso Application.OpenForms.Count <= PRV_FormsAtStep.Peek Then Exit Sub
         Dim a_step As String = PRV_Steps.Dequeue
         PRV_FormsAtStep.Push(Application.OpenForms.Count)
-        Try
-            RunStep(a_step, top)
-        Catch ex As Exception
-            Log("STEPERROR|" & a_step & "|" & If(ex.InnerException, ex).ToString)
-        End Try
-        PRV_FormsAtStep.Pop()
+        'The step runs from the message queue, not in this tick: Mono's timer does not tick again while
+        'its own tick runs, so a modal form or message box that the step opens would never be answered.
+        top.BeginInvoke(New MethodInvoker(Sub()
+                                              Try
+                                                  RunStep(a_step, top)
+                                              Catch ex As Exception
+                                                  Log("STEPERROR|" & a_step & "|" & If(ex.InnerException, ex).ToString)
+                                              End Try
+                                              PRV_FormsAtStep.Pop()
+                                          End Sub))
     End Sub
 
     Private Sub RunStep(ByVal a_step As String, ByVal top As Form)
@@ -145,6 +163,33 @@ Public Module HostProgram
                 Using picture As New Drawing.Bitmap(control.Width, control.Height)
                     control.DrawToBitmap(picture, New Drawing.Rectangle(0, 0, control.Width, control.Height))
                     picture.Save(words(1), Drawing.Imaging.ImageFormat.Png)
+                End Using
+            Case "drag"
+                Dim target As Object = Resolve(top, words(0))
+                Dim origin As Drawing.Point
+                If TypeOf target Is ToolStripItem Then
+                    origin = CType(target, ToolStripItem).Owner.PointToScreen(CType(target, ToolStripItem).Bounds.Location)
+                Else
+                    origin = CType(target, Control).PointToScreen(Drawing.Point.Empty)
+                End If
+                Dim x1 As Integer = origin.X + CInt(words(1)), y1 As Integer = origin.Y + CInt(words(2))
+                Dim x2 As Integer = origin.X + CInt(words(3)), y2 As Integer = origin.Y + CInt(words(4))
+                Dim held As String = If(words.Length > 6, words(6), "")
+                'A drag pauses after the press and before the release, so the program takes both ends.
+                Dim pause As String = If(x1 = x2 AndAlso y1 = y2, "", "sleep 0.2 ")
+                Dim script As New Text.StringBuilder(String.Format("mousemove --sync {0} {1} sleep 0.2 ", x1, y1))
+                If held > "" Then script.Append("keydown " & held & " ")
+                script.Append("mousedown 1 " & pause)
+                For i As Integer = 1 To 10
+                    script.AppendFormat(Globalization.CultureInfo.InvariantCulture, "sleep {0} mousemove {1} {2} ", CInt(words(5)) / 10000,
+                                        x1 + (x2 - x1) * i \ 10, y1 + (y2 - y1) * i \ 10)
+                Next
+                script.Append(pause & "mouseup 1" & If(held > "", " keyup " & held, ""))
+                'The step pumps messages until xdotool ends, so the program handles the drag within it.
+                Using xdotool As Process = Process.Start(New ProcessStartInfo("xdotool", script.ToString) With {.UseShellExecute = False})
+                    Do Until xdotool.HasExited
+                        Application.DoEvents()
+                    Loop
                 End Using
             Case "close"
                 top.Close()
