@@ -5,7 +5,7 @@ Imports RenneVan
 Public Class NewPageTests
 
     Private ReadOnly Folder As String = New HostRun().Folder
-    Private Const Import As String = "click ButtonImageBrowse|file {0}|click ButtonOk|"
+    Private Const Import As String = "click ButtonImageBrowse|file {0}|wait 500|click ButtonOk|"
     Private Const Fractions As String = "MeasurementDisplayFormatFraction=1"
 
     Private Function Pdf(ByVal rotation As Integer) As String

@@ -14,7 +14,7 @@ Public Class PdfBackgroundTests
     End Function
 
     'Browse, then the page selection dialog moves to page 2 (rotated) and Ok imports it.
-    Private Const ImportPage2 As String = "click ButtonImageBrowse|file %DIR%/pages.pdf|click ToolStripPositionMoveRight|click ButtonOk|"
+    Private Const ImportPage2 As String = "click ButtonImageBrowse|file %DIR%/pages.pdf|click ToolStripPositionMoveRight|wait 500|click ButtonOk|"
 
     'The values the log steps wrote for the path, joined by "|".
     Private Shared Function Logged(ByVal run As HostRun, ByVal name As String) As String
@@ -38,7 +38,7 @@ Public Class PdfBackgroundTests
         File.WriteAllText(Path.Combine(run.Folder, "notes.txt"), "not a PDF")
         RunOnPage(run, "click ButtonImageBrowse|file %DIR%/pages.pdf|log PanelPageNumbersInnerContainer.Controls.Count|log PanelPageNumbersInnerContainer.Width|" &
                        "click ToolStripPositionMoveLast|log PRV_RetPageNumber|click ToolStripPositionMoveLeft|log PRV_RetPageNumber|click ToolStripPositionMoveFirst|log PRV_RetPageNumber|" &
-                       "click ToolStripPositionMoveRight|log PRV_RetPageNumber|log PRV_RetWidth|log PRV_RetHeight|set ComboBoxEditingDPI.SelectedIndex=2|log PRV_RetEditingDPI|click ButtonOk|" &
+                       "click ToolStripPositionMoveRight|log PRV_RetPageNumber|log PRV_RetWidth|log PRV_RetHeight|set ComboBoxEditingDPI.SelectedIndex=2|log PRV_RetEditingDPI|wait 500|click ButtonOk|" &
                        "log VDMain.BaseControl.ActiveDocument.Images.Count|log VDMain.BaseControl.ActiveDocument.Images.Last.Name|log VDMain.BaseControl.ActiveDocument.Images.Last.Width|" &
                        "log VDMain.BaseControl.ActiveDocument.Images.Last.Height|log GLB_OutlineRect.BoundingBox.Bottom|log GLB_OutlineRect.BoundingBox.Top|log LabelSizeWidth.Text|" &
                        "log LabelEditingResolution.Text|log LabelImageFileName.Text|log LabelImagePaper.Text|" &

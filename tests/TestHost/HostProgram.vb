@@ -26,6 +26,7 @@ Imports System.Reflection
 '''                           after the press and before the release when it moves) and the button
 '''                           comes up; the program's loops on the button and key state see it. At one
 '''                           point it is a click held Ms milliseconds.
+'''     wait Ms               lets the program run Ms milliseconds (a user's pause before the next click)
 '''     close                 closes the newest form
 ''' A step that opens a modal form lets the next steps act on that form while it is open.
 ''' </summary>
@@ -191,6 +192,11 @@ Public Module HostProgram
                         Application.DoEvents()
                     Loop
                 End Using
+            Case "wait"
+                Dim watch As Stopwatch = Stopwatch.StartNew
+                Do While watch.ElapsedMilliseconds < CInt(rest)
+                    Application.DoEvents()
+                Loop
             Case "close"
                 top.Close()
         End Select
