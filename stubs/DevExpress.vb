@@ -82,7 +82,6 @@ Namespace DevExpress.XtraEditors.Controls
     End Enum
 
     Public Enum ProgressViewStyle
-        Solid
         Broken
     End Enum
 
@@ -90,26 +89,17 @@ End Namespace
 
 Namespace DevExpress.XtraEditors.Repository
 
-    Public Class RepositoryItemTextEdit
+    ' What the editors' Properties share: the appearance, and BeginInit/EndInit holding the control's layout.
+    Public MustInherit Class RepositoryItem(Of T As Control)
         Implements ISupportInitialize
-        Private ReadOnly Owner As TextBox
+        Protected ReadOnly Owner As T
 
         Public ReadOnly Property Appearance As DevExpress.Utils.AppearanceObject
-        Public ReadOnly Property Mask As New DevExpress.XtraEditors.Mask.MaskProperties()
 
-        Friend Sub New(ByVal owner_control As TextBox)
+        Friend Sub New(ByVal owner_control As T)
             Owner = owner_control
             Appearance = New DevExpress.Utils.AppearanceObject(owner_control)
         End Sub
-
-        Public Property MaxLength As Integer
-            Get
-                Return Owner.MaxLength
-            End Get
-            Set(ByVal value As Integer)
-                Owner.MaxLength = If(value > 0, value, 32767)
-            End Set
-        End Property
 
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
             Owner.SuspendLayout()
@@ -120,21 +110,36 @@ Namespace DevExpress.XtraEditors.Repository
         End Sub
     End Class
 
+    Public Class RepositoryItemTextEdit
+        Inherits RepositoryItem(Of TextBox)
+
+        Public ReadOnly Property Mask As New DevExpress.XtraEditors.Mask.MaskProperties()
+
+        Friend Sub New(ByVal owner_control As TextBox)
+            MyBase.New(owner_control)
+        End Sub
+
+        Public Property MaxLength As Integer
+            Get
+                Return Owner.MaxLength
+            End Get
+            Set(ByVal value As Integer)
+                Owner.MaxLength = If(value > 0, value, 32767)
+            End Set
+        End Property
+    End Class
+
     ' Minimum, Maximum and Step are the bar's own; Broken shows it in blocks.
     Public Class RepositoryItemProgressBar
-        Implements ISupportInitialize
-        Private ReadOnly Owner As ProgressBar
-        Private ViewStyle As DevExpress.XtraEditors.Controls.ProgressViewStyle
+        Inherits RepositoryItem(Of ProgressBar)
 
-        Public ReadOnly Property Appearance As DevExpress.Utils.AppearanceObject
         Public Property ProgressKind As DevExpress.XtraEditors.Controls.ProgressKind
         Public Property FlowAnimationEnabled As Boolean
         Public Property ShowTitle As Boolean
         Public Property PercentView As Boolean
 
         Friend Sub New(ByVal owner_control As ProgressBar)
-            Owner = owner_control
-            Appearance = New DevExpress.Utils.AppearanceObject(owner_control)
+            MyBase.New(owner_control)
         End Sub
 
         Public Property Minimum As Integer
@@ -164,23 +169,11 @@ Namespace DevExpress.XtraEditors.Repository
             End Set
         End Property
 
-        Public Property ProgressViewStyle As DevExpress.XtraEditors.Controls.ProgressViewStyle
-            Get
-                Return ViewStyle
-            End Get
+        Public WriteOnly Property ProgressViewStyle As DevExpress.XtraEditors.Controls.ProgressViewStyle
             Set(ByVal value As DevExpress.XtraEditors.Controls.ProgressViewStyle)
-                ViewStyle = value
-                Owner.Style = If(value = DevExpress.XtraEditors.Controls.ProgressViewStyle.Broken, ProgressBarStyle.Blocks, ProgressBarStyle.Continuous)
+                Owner.Style = ProgressBarStyle.Blocks
             End Set
         End Property
-
-        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
-            Owner.SuspendLayout()
-        End Sub
-
-        Public Sub EndInit() Implements ISupportInitialize.EndInit
-            Owner.ResumeLayout()
-        End Sub
     End Class
 
 End Namespace

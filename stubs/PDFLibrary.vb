@@ -3,7 +3,7 @@
 ' to PDFsharp 6.2.4. Rendering is not done: DARenderPageToFile writes a white JPEG of the page's size
 ' at the DPI and DARenderPageToDC draws nothing. Sizes and boxes are in PDF points (72 per inch).
 ' Codes as the callers use them: box types 1 media, 2 crop, 3 bleed, 4 trim, 5 art; box dimensions
-' 0 width, 1 height, 2 left, 3 bottom, 4 right, 5 top; LastErrorCode 404 is a wrong or missing password.
+' 0 width, 1 height, 2 left, 3 bottom; LastErrorCode 404 is a wrong or missing password.
 Imports System.Collections.Generic
 Imports System.Drawing
 Imports System.Drawing.Imaging
@@ -21,9 +21,9 @@ Namespace DebenuPDFLibrary64AX1811
 
         Private Const ErrorCannotOpen As Integer = 400      ' missing file, not a PDF, damaged PDF
         Private Const ErrorPassword As Integer = 404        ' wrong or missing password
-        Private Const ErrorBadId As Integer = 410           ' unknown file, page, capture or analysis id
+        Private Const ErrorBadId As Integer = 410           ' unknown file
         Private Const ErrorCannotWrite As Integer = 420     ' read-only file, or the save failed
-        Private Const ErrorCannotRender As Integer = 430    ' the image could not be made or written
+        Private Shared ReadOnly BoxKeys As String() = {"", "/MediaBox", "/CropBox", "/BleedBox", "/TrimBox", "/ArtBox"}    ' by box type
 
         Private Class OpenPdf
             Public Doc As PdfDocument
@@ -42,8 +42,6 @@ Namespace DebenuPDFLibrary64AX1811
         Private LastId As Integer = 0
         Private ErrorCode As Integer = 0
         Private JpegQuality As Integer = 75
-        Private RenderScale As Double = 1.0
-        Private RenderOffset As Point = Point.Empty
 
         Public Function UnlockKey(ByVal license_key As String) As Integer
             Return If(UnlockedForTests, 1, 0)
@@ -86,24 +84,16 @@ Namespace DebenuPDFLibrary64AX1811
         ' The id of page page_number (1-based), the same id each time for the same page; 0 if there is none.
         Public Function DAFindPage(ByVal file_handle As Integer, ByVal page_number As Integer) As Integer
             Dim f As OpenPdf = GetFile(file_handle)
-            If f Is Nothing Then Return 0
-            If page_number < 1 OrElse page_number > f.Doc.PageCount Then
-                ErrorCode = ErrorBadId
-                Return 0
-            End If
+            If f Is Nothing OrElse page_number < 1 OrElse page_number > f.Doc.PageCount Then Return 0
             Return PageId(f.Doc.Pages(page_number - 1))
         End Function
 
         Public Function DAGetPageWidth(ByVal file_handle As Integer, ByVal page_ref As Integer) As Double
-            Dim page As PdfPage = GetPage(file_handle, page_ref)
-            If page Is Nothing Then Return 0
-            Return page.Elements.GetRectangle("/MediaBox").Width
+            Return DAGetPageBox(file_handle, page_ref, 1, 0)
         End Function
 
         Public Function DAGetPageHeight(ByVal file_handle As Integer, ByVal page_ref As Integer) As Double
-            Dim page As PdfPage = GetPage(file_handle, page_ref)
-            If page Is Nothing Then Return 0
-            Return page.Elements.GetRectangle("/MediaBox").Height
+            Return DAGetPageBox(file_handle, page_ref, 1, 1)
         End Function
 
         ' The page's /Rotate value as 0, 90, 180 or 270.
@@ -113,11 +103,10 @@ Namespace DebenuPDFLibrary64AX1811
             Return ((page.Elements.GetInteger("/Rotate") Mod 360) + 360) Mod 360
         End Function
 
-        ' Sets the page's rotation to angle, or turns it by angle when relative is not 0. Multiples of 90 only.
+        ' Sets the page's rotation to angle (the program turns pages only this way, relative 0). Multiples of 90 only.
         Public Function DARotatePage(ByVal file_handle As Integer, ByVal page_ref As Integer, ByVal angle As Integer, ByVal relative As Integer) As Integer
             Dim page As PdfPage = GetPage(file_handle, page_ref)
             If page Is Nothing OrElse angle Mod 90 <> 0 Then Return 0
-            If relative <> 0 Then angle += page.Elements.GetInteger("/Rotate")
             page.Elements.SetInteger("/Rotate", ((angle Mod 360) + 360) Mod 360)
             Return 1
         End Function
@@ -125,32 +114,30 @@ Namespace DebenuPDFLibrary64AX1811
         ' 0 when the page has the box itself (the way PrintPDFInfo reads the answer), 1 when it has not.
         Public Function DAHasPageBox(ByVal file_handle As Integer, ByVal page_ref As Integer, ByVal box_type As Integer) As Integer
             Dim page As PdfPage = GetPage(file_handle, page_ref)
-            If page Is Nothing OrElse BoxKey(box_type) = "" Then Return 1
-            Return If(page.Elements.ContainsKey(BoxKey(box_type)), 0, 1)
+            If page Is Nothing Then Return 1
+            Return If(page.Elements.ContainsKey(BoxKeys(box_type)), 0, 1)
         End Function
 
         ' A missing crop box is the media box, and a missing bleed, trim or art box is the crop box.
         Public Function DAGetPageBox(ByVal file_handle As Integer, ByVal page_ref As Integer, ByVal box_type As Integer, ByVal dimension As Integer) As Double
             Dim page As PdfPage = GetPage(file_handle, page_ref)
-            If page Is Nothing OrElse BoxKey(box_type) = "" Then Return 0
+            If page Is Nothing Then Return 0
             Dim box As PdfRectangle = GetBox(page, box_type)
             Select Case dimension
                 Case 0 : Return box.Width
                 Case 1 : Return box.Height
                 Case 2 : Return box.X1
                 Case 3 : Return box.Y1
-                Case 4 : Return box.X2
-                Case 5 : Return box.Y2
             End Select
             Return 0
         End Function
 
         Public Function DASetPageBox(ByVal file_handle As Integer, ByVal page_ref As Integer, ByVal box_type As Integer, ByVal left As Double, ByVal bottom As Double, ByVal right As Double, ByVal top As Double) As Integer
             Dim page As PdfPage = GetPage(file_handle, page_ref)
-            If page Is Nothing OrElse BoxKey(box_type) = "" Then Return 0
+            If page Is Nothing Then Return 0
             Dim box As New PdfRectangle(New XPoint(left, bottom), New XPoint(right, top))
             ' The MediaBox property also updates the size XGraphics draws with.
-            If box_type = 1 Then page.MediaBox = box Else page.Elements.SetRectangle(BoxKey(box_type), box)
+            If box_type = 1 Then page.MediaBox = box Else page.Elements.SetRectangle(BoxKeys(box_type), box)
             Return 1
         End Function
 
@@ -174,16 +161,13 @@ Namespace DebenuPDFLibrary64AX1811
         Public Function DACapturePageEx(ByVal file_handle As Integer, ByVal page_ref As Integer, ByVal options As Integer) As Integer
             Dim f As OpenPdf = GetFile(file_handle)
             Dim page As PdfPage = GetPage(file_handle, page_ref)
-            If page Is Nothing OrElse Not f.FileIndex.ContainsKey(page) Then
-                ErrorCode = ErrorBadId
-                Return 0
-            End If
+            If page Is Nothing OrElse Not f.FileIndex.ContainsKey(page) Then Return 0
             Dim one_page As New PdfDocument()
             Using source As PdfDocument = PdfReader.Open(New MemoryStream(f.Data), f.Password, PdfDocumentOpenMode.Import)
                 Dim copy As PdfPage = one_page.AddPage(source.Pages(f.FileIndex(page)))
                 For box_type As Integer = 1 To 5
-                    copy.Elements.Remove(BoxKey(box_type))
-                    If page.Elements.ContainsKey(BoxKey(box_type)) Then copy.Elements.SetRectangle(BoxKey(box_type), page.Elements.GetRectangle(BoxKey(box_type)))
+                    copy.Elements.Remove(BoxKeys(box_type))
+                    If page.Elements.ContainsKey(BoxKeys(box_type)) Then copy.Elements.SetRectangle(BoxKeys(box_type), page.Elements.GetRectangle(BoxKeys(box_type)))
                 Next
                 copy.Elements.SetInteger("/Rotate", page.Elements.GetInteger("/Rotate"))
             End Using
@@ -259,7 +243,6 @@ Namespace DebenuPDFLibrary64AX1811
                     End Using
                 End Using
             Catch ex As Exception
-                ErrorCode = ErrorCannotRender
                 Return 0
             End Try
             Return 1
@@ -275,13 +258,12 @@ Namespace DebenuPDFLibrary64AX1811
             Return 1
         End Function
 
+        ' The scale and offset are for DARenderPageToDC, which draws nothing.
         Public Function SetRenderScale(ByVal scale As Double) As Integer
-            RenderScale = scale
             Return 1
         End Function
 
         Public Function SetRenderDCOffset(ByVal offset_x As Integer, ByVal offset_y As Integer) As Integer
-            RenderOffset = New Point(offset_x, offset_y)
             Return 1
         End Function
 
@@ -334,12 +316,8 @@ Namespace DebenuPDFLibrary64AX1811
 
         ' The text of one field of the analysis, or Nothing when the analysis has no such field.
         Public Function GetAnalysisInfo(ByVal analysis_id As Integer, ByVal analysis_item As Integer) As String
-            If Not Analyses.ContainsKey(analysis_id) Then
-                ErrorCode = ErrorBadId
-                Return Nothing
-            End If
             Dim value As String = Nothing
-            Analyses(analysis_id).TryGetValue(analysis_item, value)
+            If Analyses.ContainsKey(analysis_id) Then Analyses(analysis_id).TryGetValue(analysis_item, value)
             Return value
         End Function
 
@@ -400,11 +378,7 @@ Namespace DebenuPDFLibrary64AX1811
         Private Function GetPage(ByVal file_handle As Integer, ByVal page_ref As Integer) As PdfPage
             Dim f As OpenPdf = GetFile(file_handle)
             Dim page As PdfPage = Nothing
-            If f Is Nothing Then Return Nothing
-            If Not Pages.TryGetValue(page_ref, page) OrElse page.Owner IsNot f.Doc Then
-                ErrorCode = ErrorBadId
-                Return Nothing
-            End If
+            If f Is Nothing OrElse Not Pages.TryGetValue(page_ref, page) OrElse page.Owner IsNot f.Doc Then Return Nothing
             Return page
         End Function
 
@@ -417,19 +391,8 @@ Namespace DebenuPDFLibrary64AX1811
             Return CInt(page.Tag)
         End Function
 
-        Private Shared Function BoxKey(ByVal box_type As Integer) As String
-            Select Case box_type
-                Case 1 : Return "/MediaBox"
-                Case 2 : Return "/CropBox"
-                Case 3 : Return "/BleedBox"
-                Case 4 : Return "/TrimBox"
-                Case 5 : Return "/ArtBox"
-            End Select
-            Return ""
-        End Function
-
         Private Shared Function GetBox(ByVal page As PdfPage, ByVal box_type As Integer) As PdfRectangle
-            If page.Elements.ContainsKey(BoxKey(box_type)) OrElse box_type = 1 Then Return page.Elements.GetRectangle(BoxKey(box_type))
+            If page.Elements.ContainsKey(BoxKeys(box_type)) OrElse box_type = 1 Then Return page.Elements.GetRectangle(BoxKeys(box_type))
             Return GetBox(page, If(box_type = 2, 1, 2))
         End Function
 
@@ -444,11 +407,7 @@ Namespace DebenuPDFLibrary64AX1811
         Private Function DrawCapture(ByVal file_handle As Integer, ByVal capture_id As Integer, ByVal page_ref As Integer, ByVal x As Double, ByVal y As Double, ByVal width As Double, ByVal height As Double, ByVal angle As Double) As Integer
             Dim page As PdfPage = GetPage(file_handle, page_ref)
             Dim form As XPdfForm = Nothing
-            If page Is Nothing Then Return 0
-            If Not Captures.TryGetValue(capture_id, form) Then
-                ErrorCode = ErrorBadId
-                Return 0
-            End If
+            If page Is Nothing OrElse Not Captures.TryGetValue(capture_id, form) Then Return 0
             ' XGraphics measures down from the top of the media box.
             Dim page_top As Double = page.Elements.GetRectangle("/MediaBox").Y2
             Using gfx As XGraphics = XGraphics.FromPdfPage(page, XGraphicsPdfPageOptions.Append)

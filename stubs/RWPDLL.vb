@@ -7,24 +7,13 @@ Imports System.Text
 
 Namespace RWP564
 
-    ' A block of bytes.
+    ' A block of bytes; the program only makes one.
     Public Class ByteArray
-        Public Property Bytes As Byte()
-
-        Public Sub New()
-            Bytes = New Byte() {}
-        End Sub
-
-        Public ReadOnly Property Length As Integer
-            Get
-                Return Bytes.Length
-            End Get
-        End Property
     End Class
 
     Public NotInheritable Class RWPDLL
 
-        Public Const CustomPaperIndex As Integer = 40
+        Private Const CustomPaperIndex As Integer = 40
 
         Private Structure PaperInfo
             Public Name As String
@@ -37,21 +26,19 @@ Namespace RWP564
         ' Fills the paper catalog: US and ISO sizes in inches, index 40 the custom entry.
         Public Shared Sub InitializePageDescriptions()
             Papers = New List(Of PaperInfo)
-            Dim us As Object(,) = {{"Letter", 8.5, 11}, {"Legal", 8.5, 14}, {"Tabloid", 11, 17}, {"Executive", 7.25, 10.5},
-                                   {"Statement", 5.5, 8.5}, {"Folio", 8.5, 13}, {"Government Letter", 8, 10.5}, {"Junior Legal", 5, 8},
-                                   {"Index Card", 4, 6}, {"ANSI C", 17, 22}, {"ANSI D", 22, 34}, {"ANSI E", 34, 44},
-                                   {"Arch A", 9, 12}, {"Arch B", 12, 18}, {"Arch C", 18, 24}, {"Arch D", 24, 36},
-                                   {"Arch E", 36, 48}, {"Arch E1", 30, 42}, {"Arch E2", 26, 38}, {"Arch E3", 27, 39}}
-            For i As Integer = 0 To us.GetUpperBound(0)
-                Papers.Add(New PaperInfo With {.Name = CStr(us(i, 0)), .Width = CDbl(us(i, 1)), .Height = CDbl(us(i, 2))})
-            Next
-            ' ISO sizes in millimetres.
-            Dim iso As Object(,) = {{"A0", 841, 1189}, {"A1", 594, 841}, {"A2", 420, 594}, {"A3", 297, 420}, {"A4", 210, 297},
-                                    {"A5", 148, 210}, {"A6", 105, 148}, {"A7", 74, 105}, {"B0", 1000, 1414}, {"B1", 707, 1000},
-                                    {"B2", 500, 707}, {"B3", 353, 500}, {"B4", 250, 353}, {"B5", 176, 250}, {"B6", 125, 176},
-                                    {"C3", 324, 458}, {"C4", 229, 324}, {"C5", 162, 229}, {"C6", 114, 162}, {"DL", 110, 220}}
-            For i As Integer = 0 To iso.GetUpperBound(0)
-                Papers.Add(New PaperInfo With {.Name = CStr(iso(i, 0)), .Width = CDbl(iso(i, 1)) / 25.4, .Height = CDbl(iso(i, 2)) / 25.4})
+            ' The first 20 (US) in inches, the ISO sizes from A0 in millimetres.
+            Dim sizes As Object(,) = {{"Letter", 8.5, 11}, {"Legal", 8.5, 14}, {"Tabloid", 11, 17}, {"Executive", 7.25, 10.5},
+                                      {"Statement", 5.5, 8.5}, {"Folio", 8.5, 13}, {"Government Letter", 8, 10.5}, {"Junior Legal", 5, 8},
+                                      {"Index Card", 4, 6}, {"ANSI C", 17, 22}, {"ANSI D", 22, 34}, {"ANSI E", 34, 44},
+                                      {"Arch A", 9, 12}, {"Arch B", 12, 18}, {"Arch C", 18, 24}, {"Arch D", 24, 36},
+                                      {"Arch E", 36, 48}, {"Arch E1", 30, 42}, {"Arch E2", 26, 38}, {"Arch E3", 27, 39},
+                                      {"A0", 841, 1189}, {"A1", 594, 841}, {"A2", 420, 594}, {"A3", 297, 420}, {"A4", 210, 297},
+                                      {"A5", 148, 210}, {"A6", 105, 148}, {"A7", 74, 105}, {"B0", 1000, 1414}, {"B1", 707, 1000},
+                                      {"B2", 500, 707}, {"B3", 353, 500}, {"B4", 250, 353}, {"B5", 176, 250}, {"B6", 125, 176},
+                                      {"C3", 324, 458}, {"C4", 229, 324}, {"C5", 162, 229}, {"C6", 114, 162}, {"DL", 110, 220}}
+            For i As Integer = 0 To sizes.GetUpperBound(0)
+                Dim per_inch As Double = If(i < 20, 1, 25.4)
+                Papers.Add(New PaperInfo With {.Name = CStr(sizes(i, 0)), .Width = CDbl(sizes(i, 1)) / per_inch, .Height = CDbl(sizes(i, 2)) / per_inch})
             Next
             Papers.Add(New PaperInfo With {.Name = "Custom"})
         End Sub

@@ -3,8 +3,10 @@
 ' enums it names, and the render-side types (render, selecting modes, raster images, the mouse action).
 ' The document model is in VectorDrawObjects.vb, VectorDrawFigures.vb and VectorDrawDocument.vb; the
 ' controls are in VectorDrawControl.vb.
+Imports System.Collections.Generic
 Imports System.Drawing
 Imports System.Drawing.Imaging
+Imports System.Linq
 Imports VectorDraw.Geometry
 Imports VectorDraw.Professional.vdCollections
 Imports VectorDraw.Professional.vdObjects
@@ -86,8 +88,14 @@ Namespace VectorDraw.Geometry
 
         ''' <summary>The box spanned by two corners (copied), in any order.</summary>
         Public Sub New(p1 As gPoint, p2 As gPoint)
-            AddPoint(p1)
-            AddPoint(p2)
+            Me.New(New gPoint() {p1, p2})
+        End Sub
+
+        ''' <summary>The box around the points.</summary>
+        Friend Sub New(points As IEnumerable(Of gPoint))
+            For Each p As gPoint In points
+                AddPoint(p)
+            Next
         End Sub
 
         Public Sub New(b As Box)
@@ -171,11 +179,9 @@ Namespace VectorDraw.Geometry
         Public Sub TransformBy(m As Matrix)
             If IsEmpty Then Return
             Dim corners() As gPoint = {mMin, New gPoint(mMax.x, mMin.y, mMin.z), mMax, New gPoint(mMin.x, mMax.y, mMax.z)}
-            mMin = New gPoint(Double.MaxValue, Double.MaxValue, Double.MaxValue)
-            mMax = New gPoint(Double.MinValue, Double.MinValue, Double.MinValue)
-            For Each p As gPoint In corners
-                AddPoint(m.Transform(p))
-            Next
+            Dim b As New Box(corners.Select(Function(p) m.Transform(p)))
+            mMin = b.mMin
+            mMax = b.mMax
         End Sub
     End Class
 
@@ -347,9 +353,7 @@ Namespace VectorDraw.Render
     End Class
 
     Public Enum RasterImageType
-        Bmp = 0
         Jpeg = 1
-        Png = 2
     End Enum
 
     ''' <summary>The picture of an image definition.</summary>
@@ -360,12 +364,9 @@ Namespace VectorDraw.Render
             Bitmap = bmp
         End Sub
 
+        ''' <summary>Saves the picture as a JPEG (the one type the program asks for), otherwise as a BMP.</summary>
         Public Sub Save(fileName As String, imageType As RasterImageType)
-            Select Case imageType
-                Case RasterImageType.Jpeg : Bitmap.Save(fileName, ImageFormat.Jpeg)
-                Case RasterImageType.Png : Bitmap.Save(fileName, ImageFormat.Png)
-                Case Else : Bitmap.Save(fileName, ImageFormat.Bmp)
-            End Select
+            Bitmap.Save(fileName, If(imageType = RasterImageType.Jpeg, ImageFormat.Jpeg, ImageFormat.Bmp))
         End Sub
     End Class
 

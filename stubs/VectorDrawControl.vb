@@ -1,7 +1,6 @@
 ' Stand-in for the VectorDraw CAD engine and renderer (a plain stand-in so the project's code can run).
 ' This file: the drawing control (paints the document with GDI+, raises vdKeyDown, vdMouseDown and
 ' vdMouseWheel) and the scrollable control that hosts it.
-Imports System.Drawing
 Imports System.Windows.Forms
 Imports VectorDraw.Professional.vdObjects
 
@@ -17,24 +16,18 @@ Namespace VectorDraw.Professional.Control
         ''' <summary>Raised on the wheel; unless cancelled the view zooms (1.2 per notch).</summary>
         Public Event vdMouseWheel(e As MouseEventArgs, ByRef cancel As Boolean)
 
-        Private ReadOnly mDocument As New vdDocument()
-
         Public Sub New()
             SetStyle(ControlStyles.UserPaint Or ControlStyles.AllPaintingInWmPaint Or ControlStyles.OptimizedDoubleBuffer Or
                      ControlStyles.ResizeRedraw Or ControlStyles.Selectable, True)
-            mDocument.mControl = Me
+            ActiveDocument.mControl = Me
         End Sub
 
-        Public ReadOnly Property ActiveDocument As vdDocument
-            Get
-                Return mDocument
-            End Get
-        End Property
+        Public ReadOnly Property ActiveDocument As New vdDocument()
 
         Public Property EnableAutoGripOn As Boolean = True
 
         Public Sub Redraw()
-            mDocument.Redraw(True)
+            ActiveDocument.Redraw(True)
         End Sub
 
         Public Function GetCustomMousePointer() As Cursor
@@ -46,8 +39,8 @@ Namespace VectorDraw.Professional.Control
         End Sub
 
         Protected Overrides Sub OnPaint(e As PaintEventArgs)
-            e.Graphics.Clear(mDocument.Background)
-            mDocument.DrawEntities(e.Graphics, mDocument.World2Pixel())
+            e.Graphics.Clear(ActiveDocument.Background)
+            ActiveDocument.DrawEntities(e.Graphics, ActiveDocument.World2Pixel())
             MyBase.OnPaint(e)
         End Sub
 
@@ -67,13 +60,13 @@ Namespace VectorDraw.Professional.Control
         End Sub
 
         Protected Overrides Sub OnMouseMove(e As MouseEventArgs)
-            mDocument.ActiveLayOut.OverAllActiveAction.MouseLocation = mDocument.Pixel2World(e.X, e.Y)
+            ActiveDocument.ActiveLayOut.OverAllActiveAction.MouseLocation = ActiveDocument.Pixel2World(e.X, e.Y)
             MyBase.OnMouseMove(e)
         End Sub
 
         Protected Overrides Sub OnMouseDown(e As MouseEventArgs)
             Focus()
-            mDocument.ActiveLayOut.OverAllActiveAction.MouseLocation = mDocument.Pixel2World(e.X, e.Y)
+            ActiveDocument.ActiveLayOut.OverAllActiveAction.MouseLocation = ActiveDocument.Pixel2World(e.X, e.Y)
             Dim cancel As Boolean = False
             RaiseEvent vdMouseDown(e, cancel)
             MyBase.OnMouseDown(e)
@@ -83,8 +76,8 @@ Namespace VectorDraw.Professional.Control
             Dim cancel As Boolean = False
             RaiseEvent vdMouseWheel(e, cancel)
             If Not cancel AndAlso e.Delta <> 0 Then
-                mDocument.ViewSize = If(e.Delta > 0, mDocument.ViewSize / 1.2, mDocument.ViewSize * 1.2)
-                mDocument.Redraw(True)
+                ActiveDocument.ViewSize = If(e.Delta > 0, ActiveDocument.ViewSize / 1.2, ActiveDocument.ViewSize * 1.2)
+                ActiveDocument.Redraw(True)
             End If
             MyBase.OnMouseWheel(e)
         End Sub
@@ -98,30 +91,23 @@ Namespace vdScrollableControl
     Public Class vdScrollableControl
         Inherits UserControl
 
-        Private ReadOnly mBase As New VectorDraw.Professional.Control.VectorDrawBaseControl()
-        Private mShowLayoutTab As Boolean = True
-
         Public Sub New()
-            mBase.Dock = DockStyle.Fill
-            Controls.Add(mBase)
+            BaseControl.Dock = DockStyle.Fill
+            Controls.Add(BaseControl)
         End Sub
 
-        Public ReadOnly Property BaseControl As VectorDraw.Professional.Control.VectorDrawBaseControl
-            Get
-                Return mBase
-            End Get
-        End Property
+        Public ReadOnly Property BaseControl As New VectorDraw.Professional.Control.VectorDrawBaseControl()
 
-        ' Layout tabs and their menu are not drawn by the stand-in; the settings are kept as plain values.
+        ' Layout tabs and their menu are not drawn by the stand-in: the menu switch is a plain value and
+        ' the tab setting changes nothing.
         Public Property ShowLayoutPopupMenu As Boolean = True
 
         Public Sub SetShowLayoutTab(show As Boolean)
-            mShowLayoutTab = show
         End Sub
 
         Protected Overrides Sub OnGotFocus(e As EventArgs)
             MyBase.OnGotFocus(e)
-            mBase.Focus()
+            BaseControl.Focus()
         End Sub
     End Class
 

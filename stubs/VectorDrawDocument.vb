@@ -21,62 +21,32 @@ Namespace VectorDraw.Professional.vdObjects
         End Enum
 
         Friend mControl As VectorDraw.Professional.Control.VectorDrawBaseControl
-        Private mLayers As vdLayers
-        Private mBlocks As vdBlocks
-        Private mImages As vdImages
-        Private mSelections As vdSelections
-        Private ReadOnly mLayout As vdLayout
         Private mNextHandle As Long = 1
         Private mLoading As Boolean
         Private mTemporary As vdSelection
 
         Public Sub New()
-            mLayout = New vdLayout(Me)
+            ActiveLayOut = New vdLayout(Me)
             Reset()
         End Sub
 
         ' An empty drawing: layer "0" (active), no blocks, images or entities.
         Private Sub Reset()
-            mLayers = New vdLayers(Me)
-            mBlocks = New vdBlocks(Me)
-            mImages = New vdImages(Me)
-            mSelections = New vdSelections()
-            mLayout.Entities.RemoveAll()
+            Layers.RemoveAll()
+            Blocks.RemoveAll()
+            Images.RemoveAll()
+            ActiveLayOut.Entities.RemoveAll()
             mTemporary = Nothing
             mNextHandle = 1
-            ActiveLayer = mLayers.Add("0")
+            ActiveLayer = Layers.Add("0")
         End Sub
 
-        Public ReadOnly Property Layers As vdLayers
-            Get
-                Return mLayers
-            End Get
-        End Property
-
-        Public ReadOnly Property Blocks As vdBlocks
-            Get
-                Return mBlocks
-            End Get
-        End Property
-
-        Public ReadOnly Property Images As vdImages
-            Get
-                Return mImages
-            End Get
-        End Property
-
-        Public ReadOnly Property Selections As vdSelections
-            Get
-                Return mSelections
-            End Get
-        End Property
-
+        Public ReadOnly Property Layers As New vdLayers(Me)
+        Public ReadOnly Property Blocks As New vdBlocks(Me)
+        Public ReadOnly Property Images As New vdImages(Me)
+        ''' <summary>The named selection sets (the stand-in keeps none).</summary>
+        Public ReadOnly Property Selections As New vdSelections()
         Public ReadOnly Property ActiveLayOut As vdLayout
-            Get
-                Return mLayout
-            End Get
-        End Property
-
         Public Property ActiveLayer As vdLayer
         Public ReadOnly Property Palette As New vdPalette()
         Public Property Background As Color = Color.Black
@@ -123,7 +93,7 @@ Namespace VectorDraw.Professional.vdObjects
 
         ''' <summary>Centres the view on the visible entities of layers that are not frozen and fits them.</summary>
         Public Sub ZoomExtents()
-            Dim b As Box = mLayout.Entities.GetBoundingBox(True, True)
+            Dim b As Box = ActiveLayOut.Entities.GetBoundingBox(True, True)
             If b.IsEmpty Then Return
             Dim sz As Size = ViewPixels()
             ViewCenter = b.MidPoint
@@ -152,7 +122,7 @@ Namespace VectorDraw.Professional.vdObjects
 
         ''' <summary>Paints the shown entities, then the temporary selection, through m (drawing units to pixels).</summary>
         Friend Sub DrawEntities(g As Graphics, m As Matrix)
-            For Each f As vdFigure In mLayout.Entities.Items
+            For Each f As vdFigure In ActiveLayOut.Entities.Items
                 If f.IsShown() Then f.Draw(g, m, Me)
             Next
             If mTemporary IsNot Nothing Then
@@ -164,7 +134,7 @@ Namespace VectorDraw.Professional.vdObjects
 
         ''' <summary>The mouse position in drawing units.</summary>
         Public Function CCS_CursorPos() As gPoint
-            If mControl Is Nothing Then Return New gPoint(mLayout.OverAllActiveAction.MouseLocation)
+            If mControl Is Nothing Then Return New gPoint(ActiveLayOut.OverAllActiveAction.MouseLocation)
             Dim p As System.Drawing.Point = mControl.PointToClient(System.Windows.Forms.Control.MousePosition)
             Return Pixel2World(p.X, p.Y)
         End Function
@@ -172,9 +142,9 @@ Namespace VectorDraw.Professional.vdObjects
         ''' <summary>The top-most shown entity with grips showing that has a grip within the pick size of
         ''' pt (drawing units); gripIndex is that grip's index, -1 when none.</summary>
         Public Function GetGripFromPoint(pt As gPoint, ByRef gripIndex As Integer) As vdFigure
-            Dim tol As Double = GlobalRenderProperties.PickSize * mLayout.PixelSize
-            For i As Integer = mLayout.Entities.Count - 1 To 0 Step -1
-                Dim f As vdFigure = mLayout.Entities(i)
+            Dim tol As Double = GlobalRenderProperties.PickSize * ActiveLayOut.PixelSize
+            For i As Integer = ActiveLayOut.Entities.Count - 1 To 0 Step -1
+                Dim f As vdFigure = ActiveLayOut.Entities(i)
                 If Not f.ShowGrips OrElse Not f.IsShown() Then Continue For
                 Dim grips() As gPoint = f.GetGrips()
                 For g As Integer = 0 To grips.Length - 1
@@ -198,10 +168,10 @@ Namespace VectorDraw.Professional.vdObjects
 
         ''' <summary>The entities of the layout and of the blocks that are not deleted.</summary>
         Friend Iterator Function AllFigures() As IEnumerable(Of vdFigure)
-            For Each f As vdFigure In mLayout.Entities.Items
+            For Each f As vdFigure In ActiveLayOut.Entities.Items
                 If Not f.Deleted Then Yield f
             Next
-            For Each b As vdBlock In mBlocks.Items
+            For Each b As vdBlock In Blocks.Items
                 For Each f As vdFigure In b.Entities.Items
                     If Not f.Deleted Then Yield f
                 Next
@@ -209,13 +179,13 @@ Namespace VectorDraw.Professional.vdObjects
         End Function
 
         Private Iterator Function AllObjects() As IEnumerable(Of vdPrimary)
-            For Each l As vdLayer In mLayers.Items
+            For Each l As vdLayer In Layers.Items
                 Yield l
             Next
-            For Each d As vdImageDef In mImages.Items
+            For Each d As vdImageDef In Images.Items
                 Yield d
             Next
-            For Each b As vdBlock In mBlocks.Items
+            For Each b As vdBlock In Blocks.Items
                 Yield b
             Next
             For Each f As vdFigure In AllFigures()
@@ -235,31 +205,31 @@ Namespace VectorDraw.Professional.vdObjects
                 Reset()
                 ActiveLayer = Nothing
                 For Each le As XElement In root.Elements("layers").Elements("layer")
-                    Dim l As vdLayer = mLayers.Add(GetS(le, "name", "0"))
+                    Dim l As vdLayer = Layers.Add(GetS(le, "name", "0"))
                     l.Handle = CLng(GetD(le, "handle"))
                     l.Frozen = GetB(le, "frozen", False)
                     l.Lock = GetB(le, "lock", False)
                     l.PenColor = vdColor.Parse(GetS(le, "color", "#FF000000"))
                 Next
                 For Each ie As XElement In root.Elements("images").Elements("image")
-                    mImages.Add(GetS(ie, "name")).Handle = CLng(GetD(ie, "handle"))
+                    Images.Add(GetS(ie, "name")).Handle = CLng(GetD(ie, "handle"))
                 Next
                 Dim blockElements As List(Of XElement) = root.Elements("blocks").Elements("block").ToList()
                 For Each be As XElement In blockElements
                     Dim b As New vdBlock()
                     b.Name = GetS(be, "name")
                     b.Handle = CLng(GetD(be, "handle"))
-                    mBlocks.Add(b)
+                    Blocks.Add(b)
                 Next
                 For i As Integer = 0 To blockElements.Count - 1
                     For Each fe As XElement In blockElements(i).Elements()
-                        mBlocks(i).Entities.AddItem(FigureFromXml(fe))
+                        Blocks(i).Entities.AddItem(FigureFromXml(fe))
                     Next
                 Next
                 For Each fe As XElement In root.Elements("entities").Elements()
-                    mLayout.Entities.AddItem(FigureFromXml(fe))
+                    ActiveLayOut.Entities.AddItem(FigureFromXml(fe))
                 Next
-                ActiveLayer = mLayers.Add(GetS(root, "activeLayer", "0"))
+                ActiveLayer = Layers.Add(GetS(root, "activeLayer", "0"))
                 mLoading = False
                 mNextHandle = Math.Max(CLng(GetD(root, "nextHandle", 1)), AllObjects().Select(Function(o) o.Handle).DefaultIfEmpty(0).Max() + 1)
                 For Each o As vdPrimary In AllObjects().ToList()
@@ -301,25 +271,25 @@ Namespace VectorDraw.Professional.vdObjects
                 root.SetAttributeValue("nextHandle", mNextHandle)
                 root.SetAttributeValue("activeLayer", If(ActiveLayer Is Nothing, "0", ActiveLayer.Name))
                 Dim layers As New XElement("layers")
-                For Each l As vdLayer In mLayers.Items
+                For Each l As vdLayer In Me.Layers.Items
                     If l.Deleted Then Continue For
                     layers.Add(New XElement("layer", New XAttribute("handle", l.Handle), New XAttribute("name", l.Name),
                                             New XAttribute("frozen", If(l.Frozen, "1", "0")), New XAttribute("lock", If(l.Lock, "1", "0")),
                                             New XAttribute("color", l.PenColor.ToText())))
                 Next
                 Dim images As New XElement("images")
-                For Each d As vdImageDef In mImages.Items
+                For Each d As vdImageDef In Me.Images.Items
                     If Not d.Deleted Then images.Add(New XElement("image", New XAttribute("handle", d.Handle), New XAttribute("name", d.Name)))
                 Next
                 Dim blocks As New XElement("blocks")
-                For Each b As vdBlock In mBlocks.Items
+                For Each b As vdBlock In Me.Blocks.Items
                     If b.Deleted Then Continue For
                     Dim be As New XElement("block", New XAttribute("handle", b.Handle), New XAttribute("name", b.Name))
                     AddFigures(be, b.Entities)
                     blocks.Add(be)
                 Next
                 Dim entities As New XElement("entities")
-                AddFigures(entities, mLayout.Entities)
+                AddFigures(entities, ActiveLayOut.Entities)
                 root.Add(layers, images, blocks, entities)
                 root.Save(fileName)
                 Return True
@@ -341,21 +311,14 @@ Namespace VectorDraw.Professional.vdObjects
     ''' <summary>The model layout: its entities, picking and the view's matrices.</summary>
     Public Class vdLayout
         Private ReadOnly mDoc As vdDocument
-        Private ReadOnly mEntities As New vdEntities()
-        Private ReadOnly mRender As vdRender
-        Private ReadOnly mAction As New BaseAction()
 
         Friend Sub New(doc As vdDocument)
             mDoc = doc
-            mEntities.Document = doc
-            mRender = New vdRender(doc)
+            Entities.Document = doc
+            ActiveActionRender = New vdRender(doc)
         End Sub
 
-        Public ReadOnly Property Entities As vdEntities
-            Get
-                Return mEntities
-            End Get
-        End Property
+        Public ReadOnly Property Entities As New vdEntities()
 
         ''' <summary>Drawing units per screen pixel.</summary>
         Public ReadOnly Property PixelSize As Double
@@ -365,16 +328,7 @@ Namespace VectorDraw.Professional.vdObjects
         End Property
 
         Public ReadOnly Property ActiveActionRender As vdRender
-            Get
-                Return mRender
-            End Get
-        End Property
-
-        Public ReadOnly Property OverAllActiveAction As BaseAction
-            Get
-                Return mAction
-            End Get
-        End Property
+        Public ReadOnly Property OverAllActiveAction As New BaseAction()
 
         ''' <summary>Drawing units to view units (drawing units relative to the view centre).</summary>
         Public ReadOnly Property World2ViewMatrix As Matrix
@@ -390,8 +344,8 @@ Namespace VectorDraw.Professional.vdObjects
         Public Function GetEntityFromPoint(pt As VectorDraw.Geometry.POINT, pickSize As Integer, skipLockedLayers As Boolean) As vdFigure
             Dim wp As gPoint = mDoc.Pixel2World(pt.x, pt.y)
             Dim tol As Double = pickSize * PixelSize
-            For i As Integer = mEntities.Count - 1 To 0 Step -1
-                Dim f As vdFigure = mEntities(i)
+            For i As Integer = Entities.Count - 1 To 0 Step -1
+                Dim f As vdFigure = Entities(i)
                 If Not f.IsShown() Then Continue For
                 If skipLockedLayers AndAlso f.Layer IsNot Nothing AndAlso f.Layer.Lock Then Continue For
                 If f.HitTest(wp, tol) Then Return f

@@ -1,13 +1,11 @@
 ' Stand-in for the VectorDraw CAD engine and renderer (a plain stand-in so the project's code can run).
 ' This file: the figures (entities) - geometry, bounding boxes, transforms, picking, GDI+ drawing and
 ' their part of the XML file.
-Imports System.Collections.Generic
 Imports System.Drawing
 Imports System.Linq
 Imports System.Xml.Linq
 Imports VectorDraw.Geometry
 Imports VectorDraw.Professional.Constants
-Imports VectorDraw.Professional.vdCollections
 Imports VectorDraw.Professional.vdObjects
 Imports VectorDraw.Professional.vdPrimaries
 
@@ -23,12 +21,9 @@ Namespace VectorDraw.Professional.vdPrimaries
         End Enum
 
         Friend mLayer As vdLayer
-        Friend mPenColor As New vdColor()
         ' Insertion point and rotation (radians, counter-clockwise about it) of the figures that have one.
         Friend mIns As gPoint
         Friend mRotation As Double
-        ' The fill of the figures that have one.
-        Friend mHatch As vdHatchProperties
 
         Public Property Visibility As VisibilityEnum = VisibilityEnum.Visible
         Public Property PenWidth As Double
@@ -36,6 +31,10 @@ Namespace VectorDraw.Professional.vdPrimaries
         Public Property ShowGrips As Boolean = True
         Public Property HighLight As Boolean
         Public Property URL As String = ""
+        Public Property PenColor As vdColor = New vdColor()
+        ''' <summary>The fill (Nothing: none); the program sets it on rects, images, polylines, circles,
+        ''' ellipses and arcs.</summary>
+        Public Property HatchProperties As vdHatchProperties
 
         Public Property Layer As vdLayer
             Get
@@ -44,15 +43,6 @@ Namespace VectorDraw.Professional.vdPrimaries
             End Get
             Set(value As vdLayer)
                 mLayer = value
-            End Set
-        End Property
-
-        Public Property PenColor As vdColor
-            Get
-                Return mPenColor
-            End Get
-            Set(value As vdColor)
-                mPenColor = value
             End Set
         End Property
 
@@ -71,10 +61,10 @@ Namespace VectorDraw.Professional.vdPrimaries
         Public Overridable Function Clone(doc As vdDocument) As Object
             Dim c As vdFigure = CType(MemberwiseClone(), vdFigure)
             c.Handle = 0
-            c.mPenColor = mPenColor.Clone()
+            c.PenColor = PenColor.Clone()
             c.XProperties = XProperties.Clone()
             If mIns IsNot Nothing Then c.mIns = New gPoint(mIns)
-            If mHatch IsNot Nothing Then c.mHatch = CType(mHatch.Clone(), vdHatchProperties)
+            If HatchProperties IsNot Nothing Then c.HatchProperties = CType(HatchProperties.Clone(), vdHatchProperties)
             If doc IsNot Nothing Then c.Document = doc
             Return c
         End Function
@@ -92,7 +82,7 @@ Namespace VectorDraw.Professional.vdPrimaries
         Public Sub setDocumentDefaults()
             If Document Is Nothing Then Return
             mLayer = Document.ActiveLayer
-            mPenColor = New vdColor()
+            PenColor = New vdColor()
             PenWidth = 0
             Visibility = VisibilityEnum.Visible
         End Sub
@@ -125,16 +115,16 @@ Namespace VectorDraw.Professional.vdPrimaries
             el.SetAttributeValue("visible", If(Visibility = VisibilityEnum.Visible, "1", "0"))
             el.SetAttributeValue("showGrips", If(ShowGrips, "1", "0"))
             el.SetAttributeValue("highLight", If(HighLight, "1", "0"))
-            el.SetAttributeValue("penColor", mPenColor.ToText())
+            el.SetAttributeValue("penColor", PenColor.ToText())
             el.SetAttributeValue("penWidth", Num(PenWidth))
             If LineType IsNot Nothing Then el.SetAttributeValue("lineType", LineType.Name)
             If mIns IsNot Nothing Then
                 WritePoint(el, mIns, "")
                 el.SetAttributeValue("rotation", Num(mRotation))
             End If
-            If mHatch IsNot Nothing Then
-                el.SetAttributeValue("fill", If(mHatch.FillMode = VdConstFill.VdFillModeSolid, "solid", "none"))
-                el.SetAttributeValue("fillColor", mHatch.FillColor.ToText())
+            If HatchProperties IsNot Nothing Then
+                el.SetAttributeValue("fill", If(HatchProperties.FillMode = VdConstFill.VdFillModeSolid, "solid", "none"))
+                el.SetAttributeValue("fillColor", HatchProperties.FillColor.ToText())
             End If
             WriteXProps(el, XProperties)
         End Sub
@@ -149,7 +139,7 @@ Namespace VectorDraw.Professional.vdPrimaries
             Visibility = If(GetB(el, "visible", True), VisibilityEnum.Visible, VisibilityEnum.Invisible)
             ShowGrips = GetB(el, "showGrips", True)
             HighLight = GetB(el, "highLight", False)
-            mPenColor = vdColor.Parse(GetS(el, "penColor", "bylayer"))
+            PenColor = vdColor.Parse(GetS(el, "penColor", "bylayer"))
             PenWidth = GetD(el, "penWidth")
             If el.Attribute("lineType") IsNot Nothing Then LineType = New vdLineType(GetS(el, "lineType"))
             If mIns IsNot Nothing Then
@@ -157,8 +147,8 @@ Namespace VectorDraw.Professional.vdPrimaries
                 mRotation = NormalizeAngle(GetD(el, "rotation"))
             End If
             If el.Attribute("fill") IsNot Nothing Then
-                mHatch = New vdHatchProperties(If(GetS(el, "fill").ToLowerInvariant() = "solid", VdConstFill.VdFillModeSolid, VdConstFill.VdFillModeNone))
-                mHatch.FillColor = vdColor.Parse(GetS(el, "fillColor", "bylayer"))
+                HatchProperties = New vdHatchProperties(If(GetS(el, "fill").ToLowerInvariant() = "solid", VdConstFill.VdFillModeSolid, VdConstFill.VdFillModeNone))
+                HatchProperties.FillColor = vdColor.Parse(GetS(el, "fillColor", "bylayer"))
             End If
             ReadXProps(el, XProperties)
         End Sub
@@ -216,18 +206,18 @@ Namespace VectorDraw.Professional.vdPrimaries
         End Function
 
         Friend Function MakePen(doc As vdDocument, m As Matrix) As Pen
-            Return New Pen(mPenColor.Resolve(doc, Layer), CSng(Math.Max(1.0, PenWidth * ScaleOf(m))))
+            Return New Pen(PenColor.Resolve(doc, Layer), CSng(Math.Max(1.0, PenWidth * ScaleOf(m))))
         End Function
 
         Friend Function SolidFill() As Boolean
-            Return mHatch IsNot Nothing AndAlso mHatch.FillMode = VdConstFill.VdFillModeSolid
+            Return HatchProperties IsNot Nothing AndAlso HatchProperties.FillMode = VdConstFill.VdFillModeSolid
         End Function
 
         Friend Sub DrawOutline(g As Graphics, m As Matrix, doc As vdDocument, pts As gPoint(), closed As Boolean)
             Dim pix() As PointF = pts.Select(Function(p) Px(m, p)).ToArray()
             If pix.Length < 2 Then Return
             If closed AndAlso SolidFill() Then
-                Using br As New SolidBrush(mHatch.FillColor.Resolve(doc, Layer))
+                Using br As New SolidBrush(HatchProperties.FillColor.Resolve(doc, Layer))
                     g.FillPolygon(br, pix)
                 End Using
             End If
@@ -241,25 +231,13 @@ End Namespace
 
 Namespace VectorDraw.Professional.vdFigures
 
-    ''' <summary>A rectangle: InsertionPoint is the lower-left corner before rotation; Rotation (radians)
-    ''' turns it about the insertion point.</summary>
-    Public Class vdRect
+    ''' <summary>A figure placed at InsertionPoint and turned by Rotation (radians) about it: vdInsert and
+    ''' the frames.</summary>
+    Public MustInherit Class vdPlacedFigure
         Inherits vdFigure
-
-        Public Property Width As Double
-        Public Property Height As Double
 
         Friend Sub New()
             mIns = New gPoint()
-        End Sub
-
-        Public Sub New(doc As vdDocument, insertionPoint As gPoint, width As Double, height As Double, rotation As Double)
-            Document = doc
-            setDocumentDefaults()
-            mIns = New gPoint(insertionPoint)
-            Me.Width = width
-            Me.Height = height
-            mRotation = NormalizeAngle(rotation)
         End Sub
 
         Public Property InsertionPoint As gPoint
@@ -279,23 +257,29 @@ Namespace VectorDraw.Professional.vdFigures
                 mRotation = NormalizeAngle(value)
             End Set
         End Property
+    End Class
 
-        Public Property HatchProperties As vdHatchProperties
-            Get
-                Return mHatch
-            End Get
-            Set(value As vdHatchProperties)
-                mHatch = value
-            End Set
-        End Property
+    ''' <summary>A Width x height frame whose lower-left corner before rotation is InsertionPoint: vdRect
+    ''' and vdImage.</summary>
+    Public MustInherit Class vdFrameFigure
+        Inherits vdPlacedFigure
+
+        Public Property Width As Double
+
+        ''' <summary>The frame's height: the rect's own, the image's from its picture.</summary>
+        Friend MustOverride Function FrameHeight() As Double
+
+        ''' <summary>Stretches the height by sy after a transform (the image's follows its width).</summary>
+        Friend Overridable Sub StretchHeight(sy As Double)
+        End Sub
+
+        Friend Function Corners() As gPoint()
+            Return FrameCorners(mIns, mRotation, Width, FrameHeight())
+        End Function
 
         Public Overrides ReadOnly Property BoundingBox As Box
             Get
-                Dim b As New Box()
-                For Each p As gPoint In FrameCorners(mIns, mRotation, Width, Height)
-                    b.AddPoint(p)
-                Next
-                Return b
+                Return New Box(Corners())
             End Get
         End Property
 
@@ -303,21 +287,49 @@ Namespace VectorDraw.Professional.vdFigures
             Dim sx, sy As Double
             TransformFrame(m, mIns, mRotation, sx, sy)
             Width *= sx
+            StretchHeight(sy)
+        End Sub
+
+        Friend Overrides Function HitTest(p As gPoint, tol As Double) As Boolean
+            Dim l As gPoint = ToLocal(p, mIns, mRotation)
+            Return InRange(l.x, 0, Width, tol) AndAlso InRange(l.y, 0, FrameHeight(), tol)
+        End Function
+    End Class
+
+    ''' <summary>A rectangle: InsertionPoint is the lower-left corner before rotation; Rotation (radians)
+    ''' turns it about the insertion point.</summary>
+    Public Class vdRect
+        Inherits vdFrameFigure
+
+        Public Property Height As Double
+
+        Friend Sub New()
+        End Sub
+
+        Public Sub New(doc As vdDocument, insertionPoint As gPoint, width As Double, height As Double, rotation As Double)
+            Document = doc
+            setDocumentDefaults()
+            mIns = New gPoint(insertionPoint)
+            Me.Width = width
+            Me.Height = height
+            mRotation = NormalizeAngle(rotation)
+        End Sub
+
+        Friend Overrides Function FrameHeight() As Double
+            Return Height
+        End Function
+
+        Friend Overrides Sub StretchHeight(sy As Double)
             Height *= sy
         End Sub
 
         Friend Overrides Function GetGrips() As gPoint()
-            Dim c() As gPoint = FrameCorners(mIns, mRotation, Width, Height)
+            Dim c() As gPoint = Corners()
             Return New gPoint() {c(0), c(2)}
         End Function
 
-        Friend Overrides Function HitTest(p As gPoint, tol As Double) As Boolean
-            Dim l As gPoint = ToLocal(p, mIns, mRotation)
-            Return InRange(l.x, 0, Width, tol) AndAlso InRange(l.y, 0, Height, tol)
-        End Function
-
         Friend Overrides Sub Draw(g As Graphics, m As Matrix, doc As vdDocument)
-            DrawOutline(g, m, doc, FrameCorners(mIns, mRotation, Width, Height), True)
+            DrawOutline(g, m, doc, Corners(), True)
         End Sub
 
         Friend Overrides Sub WriteXml(el As XElement, doc As vdDocument)
@@ -335,14 +347,13 @@ Namespace VectorDraw.Professional.vdFigures
 
     ''' <summary>A block placed at InsertionPoint, scaled by Xscale/Yscale and turned by Rotation about it.</summary>
     Public Class vdInsert
-        Inherits vdFigure
+        Inherits vdPlacedFigure
 
         Public Property Block As vdBlock
         Public Property Xscale As Double = 1.0
         Public Property Yscale As Double = 1.0
 
         Friend Sub New()
-            mIns = New gPoint()
         End Sub
 
         ''' <summary>zScale is accepted for the signature; the stand-in is 2D.</summary>
@@ -355,24 +366,6 @@ Namespace VectorDraw.Professional.vdFigures
             Me.Xscale = xScale
             Me.Yscale = yScale
         End Sub
-
-        Public Property InsertionPoint As gPoint
-            Get
-                Return mIns
-            End Get
-            Set(value As gPoint)
-                mIns = New gPoint(value)
-            End Set
-        End Property
-
-        Public Property Rotation As Double
-            Get
-                Return mRotation
-            End Get
-            Set(value As Double)
-                mRotation = NormalizeAngle(value)
-            End Set
-        End Property
 
         ''' <summary>Block coordinates to drawing units.</summary>
         Friend Function InsertMatrix() As Matrix
@@ -442,24 +435,10 @@ Namespace VectorDraw.Professional.vdFigures
     ''' <summary>A raster image: its lower-left corner at InsertionPoint, Width in drawing units, Height
     ''' following the picture's aspect, turned by Rotation about the insertion point.</summary>
     Public Class vdImage
-        Inherits vdFigure
+        Inherits vdFrameFigure
 
         Public Property ImageDefinition As vdImageDef
-        Public Property Width As Double
         Public Property Display As VdConstImg
-
-        Public Sub New()
-            mIns = New gPoint()
-        End Sub
-
-        Public Property InsertionPoint As gPoint
-            Get
-                Return mIns
-            End Get
-            Set(value As gPoint)
-                mIns = New gPoint(value)
-            End Set
-        End Property
 
         Public ReadOnly Property Height As Double
             Get
@@ -468,48 +447,13 @@ Namespace VectorDraw.Professional.vdFigures
             End Get
         End Property
 
-        Public Property Rotation As Double
-            Get
-                Return mRotation
-            End Get
-            Set(value As Double)
-                mRotation = NormalizeAngle(value)
-            End Set
-        End Property
-
-        Public Property HatchProperties As vdHatchProperties
-            Get
-                Return mHatch
-            End Get
-            Set(value As vdHatchProperties)
-                mHatch = value
-            End Set
-        End Property
-
-        Public Overrides ReadOnly Property BoundingBox As Box
-            Get
-                Dim b As New Box()
-                For Each p As gPoint In FrameCorners(mIns, mRotation, Width, Height)
-                    b.AddPoint(p)
-                Next
-                Return b
-            End Get
-        End Property
-
-        Public Overrides Sub Transformby(m As Matrix)
-            Dim sx, sy As Double
-            TransformFrame(m, mIns, mRotation, sx, sy)
-            Width *= sx
-        End Sub
-
-        Friend Overrides Function HitTest(p As gPoint, tol As Double) As Boolean
-            Dim l As gPoint = ToLocal(p, mIns, mRotation)
-            Return InRange(l.x, 0, Width, tol) AndAlso InRange(l.y, 0, Height, tol)
+        Friend Overrides Function FrameHeight() As Double
+            Return Height
         End Function
 
         Friend Overrides Sub Draw(g As Graphics, m As Matrix, doc As vdDocument)
             If ImageDefinition Is Nothing OrElse ImageDefinition.Image Is Nothing OrElse Width = 0 Then Return
-            Dim c() As gPoint = FrameCorners(mIns, mRotation, Width, Height)
+            Dim c() As gPoint = Corners()
             ' Upper-left, upper-right, lower-left of the picture.
             g.DrawImage(ImageDefinition.Image.Bitmap, New PointF() {Px(m, c(3)), Px(m, c(2)), Px(m, c(0))})
         End Sub
@@ -541,23 +485,10 @@ Namespace VectorDraw.Professional.vdFigures
             mIns = New gPoint()
         End Sub
 
-        Friend Property InsertionPoint As gPoint
-            Get
-                Return mIns
-            End Get
-            Set(value As gPoint)
-                mIns = New gPoint(value)
-            End Set
-        End Property
-
         ''' <summary>Estimated from the letter count (0.6 of the height per letter).</summary>
         Public Overrides ReadOnly Property BoundingBox As Box
             Get
-                Dim b As New Box()
-                For Each p As gPoint In FrameCorners(mIns, mRotation, TextString.Length * Height * 0.6, Height)
-                    b.AddPoint(p)
-                Next
-                Return b
+                Return New Box(FrameCorners(mIns, mRotation, TextString.Length * Height * 0.6, Height))
             End Get
         End Property
 
@@ -574,7 +505,7 @@ Namespace VectorDraw.Professional.vdFigures
             Dim top As PointF = Px(m, FrameCorners(mIns, mRotation, 0, Height)(3))
             g.TranslateTransform(top.X, top.Y)
             g.RotateTransform(CSng(-mRotation * 180 / Math.PI))
-            Using fnt As New Font(FontFamily.GenericSansSerif, CSng(size), GraphicsUnit.Pixel), br As New SolidBrush(mPenColor.Resolve(doc, Layer))
+            Using fnt As New Font(FontFamily.GenericSansSerif, CSng(size), GraphicsUnit.Pixel), br As New SolidBrush(PenColor.Resolve(doc, Layer))
                 g.DrawString(TextString, fnt, br, 0, 0)
             End Using
             g.Restore(state)
@@ -698,22 +629,9 @@ Namespace VectorDraw.Professional.vdFigures
             mVertexes.Items.Add(New Vertex(v))
         End Sub
 
-        Public Property HatchProperties As vdHatchProperties
-            Get
-                Return mHatch
-            End Get
-            Set(value As vdHatchProperties)
-                mHatch = value
-            End Set
-        End Property
-
         Public Overrides ReadOnly Property BoundingBox As Box
             Get
-                Dim b As New Box()
-                For Each v As Vertex In mVertexes.Items
-                    b.AddPoint(v)
-                Next
-                Return b
+                Return New Box(mVertexes.Items)
             End Get
         End Property
 
@@ -753,46 +671,17 @@ Namespace VectorDraw.Professional.vdFigures
         End Sub
     End Class
 
-    ''' <summary>Kept for its hatch (the program only casts to it); the stand-in gives it no geometry.</summary>
+    ''' <summary>The program only casts to these for their hatch; the stand-in gives them no geometry.</summary>
     Public Class vdCircle
         Inherits vdFigure
-
-        Public Property HatchProperties As vdHatchProperties
-            Get
-                Return mHatch
-            End Get
-            Set(value As vdHatchProperties)
-                mHatch = value
-            End Set
-        End Property
     End Class
 
-    ''' <summary>Kept for its hatch (the program only casts to it); the stand-in gives it no geometry.</summary>
     Public Class vdEllipse
         Inherits vdFigure
-
-        Public Property HatchProperties As vdHatchProperties
-            Get
-                Return mHatch
-            End Get
-            Set(value As vdHatchProperties)
-                mHatch = value
-            End Set
-        End Property
     End Class
 
-    ''' <summary>Kept for its hatch (the program only casts to it); the stand-in gives it no geometry.</summary>
     Public Class vdArc
         Inherits vdFigure
-
-        Public Property HatchProperties As vdHatchProperties
-            Get
-                Return mHatch
-            End Get
-            Set(value As vdHatchProperties)
-                mHatch = value
-            End Set
-        End Property
     End Class
 
 End Namespace

@@ -338,8 +338,6 @@ Namespace VectorDraw.Professional.vdPrimaries
     Public Class vdImageDef
         Inherits vdPrimary
 
-        Private mImage As RasterImage
-
         Public Sub New()
         End Sub
 
@@ -348,7 +346,7 @@ Namespace VectorDraw.Professional.vdPrimaries
             If File.Exists(fileName) Then
                 Try
                     Using fs As New FileStream(fileName, FileMode.Open, FileAccess.Read), pic As System.Drawing.Image = System.Drawing.Image.FromStream(fs)
-                        mImage = New RasterImage(New Bitmap(pic))
+                        Image = New RasterImage(New Bitmap(pic))
                     End Using
                 Catch ex As Exception
                     ' Not a picture: the definition stays empty, as for a missing file.
@@ -360,21 +358,17 @@ Namespace VectorDraw.Professional.vdPrimaries
         Public Property Name As String = ""
 
         Public ReadOnly Property Image As RasterImage
-            Get
-                Return mImage
-            End Get
-        End Property
 
         ''' <summary>Pixels across (0 without a picture).</summary>
         Public ReadOnly Property Width As Integer
             Get
-                Return If(mImage Is Nothing, 0, mImage.Bitmap.Width)
+                Return If(Image Is Nothing, 0, Image.Bitmap.Width)
             End Get
         End Property
 
         Public ReadOnly Property Height As Integer
             Get
-                Return If(mImage Is Nothing, 0, mImage.Bitmap.Height)
+                Return If(Image Is Nothing, 0, Image.Bitmap.Height)
             End Get
         End Property
     End Class
@@ -419,6 +413,12 @@ Namespace VectorDraw.Professional.vdCollections
 
         Public Sub RemoveAll()
             Items.Clear()
+        End Sub
+
+        ''' <summary>Removes the items that are not in used (the purges).</summary>
+        Friend Sub RemoveUnused(used As IEnumerable(Of T))
+            Dim inUse As New HashSet(Of T)(used)
+            Items.RemoveAll(Function(x) Not inUse.Contains(x))
         End Sub
     End Class
 
@@ -495,11 +495,7 @@ Namespace VectorDraw.Professional.vdCollections
 
         ''' <summary>Removes the layers no entity uses, except "0" and the active layer.</summary>
         Public Sub Purge()
-            Dim used As New HashSet(Of vdLayer)
-            For Each f As vdFigure In mDocument.AllFigures()
-                If f.mLayer IsNot Nothing Then used.Add(f.mLayer)
-            Next
-            Items.RemoveAll(Function(l) l.Name <> "0" AndAlso l IsNot mDocument.ActiveLayer AndAlso Not used.Contains(l))
+            RemoveUnused(mDocument.AllFigures().Select(Function(f) f.mLayer).Concat(Items.Where(Function(l) l.Name = "0" OrElse l Is mDocument.ActiveLayer)))
         End Sub
     End Class
 
@@ -528,11 +524,7 @@ Namespace VectorDraw.Professional.vdCollections
 
         ''' <summary>Removes the blocks no insert uses.</summary>
         Public Sub Purge()
-            Dim used As New HashSet(Of vdBlock)
-            For Each f As vdFigure In mDocument.AllFigures()
-                If TypeOf f Is vdInsert AndAlso CType(f, vdInsert).Block IsNot Nothing Then used.Add(CType(f, vdInsert).Block)
-            Next
-            Items.RemoveAll(Function(b) Not used.Contains(b))
+            RemoveUnused(mDocument.AllFigures().OfType(Of vdInsert)().Select(Function(i) i.Block))
         End Sub
     End Class
 
@@ -559,11 +551,7 @@ Namespace VectorDraw.Professional.vdCollections
 
         ''' <summary>Removes the definitions no image entity uses.</summary>
         Public Sub Purge()
-            Dim used As New HashSet(Of vdImageDef)
-            For Each f As vdFigure In mDocument.AllFigures()
-                If TypeOf f Is vdImage AndAlso CType(f, vdImage).ImageDefinition IsNot Nothing Then used.Add(CType(f, vdImage).ImageDefinition)
-            Next
-            Items.RemoveAll(Function(d) Not used.Contains(d))
+            RemoveUnused(mDocument.AllFigures().OfType(Of vdImage)().Select(Function(i) i.ImageDefinition))
         End Sub
     End Class
 
@@ -578,11 +566,7 @@ Namespace VectorDraw.Professional.vdCollections
 
         Private mDocument As vdDocument
 
-        Public Sub New()
-            Me.New("")
-        End Sub
-
-        Public Sub New(name As String)
+        Public Sub New(Optional name As String = "")
             Me.Name = name
         End Sub
 
@@ -627,10 +611,7 @@ Namespace VectorDraw.Professional.vdCollections
         ''' <summary>Adds the shown layout entities (visible, layer not frozen) whose box meets (crossing) or
         ''' lies inside (window) the box around the points.</summary>
         Public Sub [Select](mode As RenderSelect.SelectingMode, points As gPoints)
-            Dim area As New Box()
-            For Each p As gPoint In points.Items
-                area.AddPoint(p)
-            Next
+            Dim area As New Box(points.Items)
             For Each f As vdFigure In Document.ActiveLayOut.Entities.Items
                 If Not f.IsShown() OrElse Items.Contains(f) Then Continue For
                 Dim b As Box = f.BoundingBox
@@ -666,13 +647,7 @@ Namespace VectorDraw.Professional.vdCollections
     End Class
 
     Public Class vdLineTypes
-        Private ReadOnly mSolid As New vdLineType("Solid")
-
-        Public ReadOnly Property Solid As vdLineType
-            Get
-                Return mSolid
-            End Get
-        End Property
+        Public ReadOnly Property Solid As New vdLineType("Solid")
     End Class
 
 End Namespace

@@ -23,17 +23,17 @@ Namespace WindowsApi
         Private Display As IntPtr = IntPtr.Zero
         Private DisplayTried As Boolean = False
 
-        ' The X keysyms of the keys the program asks about.
-        Private Function KeySyms(ByVal key As Keys) As Integer()
+        ' The X keysym of a key the program asks about, 0 (no key) for any other.
+        Private Function KeySym(ByVal key As Keys) As Integer
             Select Case key
-                Case Keys.Left : Return {&HFF51}
-                Case Keys.Up : Return {&HFF52}
-                Case Keys.Right : Return {&HFF53}
-                Case Keys.Down : Return {&HFF54}
-                Case Keys.ShiftKey : Return {&HFFE1, &HFFE2}     ' Shift_L, Shift_R
-                Case Keys.R : Return {&H72}                     ' r
+                Case Keys.Left : Return &HFF51
+                Case Keys.Up : Return &HFF52
+                Case Keys.Right : Return &HFF53
+                Case Keys.Down : Return &HFF54
+                Case Keys.R : Return &H72       ' r
+                Case Keys.ShiftKey : Return &HFFE1   ' Shift_L
             End Select
-            Return New Integer() {}
+            Return 0
         End Function
 
         ' &H8000 while the key is held down, 0 otherwise (and when there is no X display).
@@ -49,10 +49,8 @@ Namespace WindowsApi
             If Display = IntPtr.Zero Then Return 0
             Dim keymap(31) As Byte
             XQueryKeymap(Display, keymap)
-            For Each sym As Integer In KeySyms(vKey)
-                Dim code As Integer = XKeysymToKeycode(Display, New IntPtr(sym))
-                If code <> 0 AndAlso (keymap(code \ 8) And (1 << (code Mod 8))) <> 0 Then Return &H8000S
-            Next
+            Dim code As Integer = XKeysymToKeycode(Display, New IntPtr(KeySym(vKey)))
+            If code <> 0 AndAlso (keymap(code \ 8) And (1 << (code Mod 8))) <> 0 Then Return &H8000S
             Return 0
         End Function
 
