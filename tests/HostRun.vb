@@ -62,3 +62,14 @@ Public Class HostRun
     End Function
 
 End Class
+
+'Doubles equal to within a millionth.
+Public Class Near
+    Implements IEqualityComparer(Of Double)
+    Public Overloads Function Equals(x As Double, y As Double) As Boolean Implements IEqualityComparer(Of Double).Equals
+        Return Math.Abs(x - y) < 0.000001
+    End Function
+    Public Overloads Function GetHashCode(obj As Double) As Integer Implements IEqualityComparer(Of Double).GetHashCode
+        Return 0
+    End Function
+End Class

@@ -148,16 +148,6 @@ Public Class PlacingTests
         Assert.Equal(42, Directory.GetFiles(Path.Combine(run.TilesPath, "1", "Final")).Length)
     End Sub
 
-    Private Class Near
-        Implements IEqualityComparer(Of Double)
-        Public Overloads Function Equals(x As Double, y As Double) As Boolean Implements IEqualityComparer(Of Double).Equals
-            Return Math.Abs(x - y) < 0.000001
-        End Function
-        Public Overloads Function GetHashCode(obj As Double) As Integer Implements IEqualityComparer(Of Double).GetHashCode
-            Return 0
-        End Function
-    End Class
-
     '---- the program's own rules, in this process ----
 
     'A 2 x 1 picture block inserted at 3,3 on a locked layer, and its outline.

@@ -52,18 +52,8 @@ Public Class ProjectPageTests
             "click ToolStripButtonZoomFit|log VDMain.BaseControl.ActiveDocument.ViewSize|wheel VDMain.BaseControl 120|" &
             "log VDMain.BaseControl.ActiveDocument.ViewSize|close", "ProjectPath=" & Samples.WriteLetterProject(Folder), "MouseWheelDirection=-1")
         Dim sizes() As Double = run.Log.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(l) Double.Parse(l.Substring(l.IndexOf("="c) + 1), Globalization.CultureInfo.InvariantCulture)).ToArray
-        Assert.Equal({11 / 1.2, 11 * 1.2, 11, 11 / 1.2}, sizes, New Comparer)
+        Assert.Equal({11 / 1.2, 11 * 1.2, 11, 11 / 1.2}, sizes, New Near)
     End Sub
-
-    Private Class Comparer
-        Implements IEqualityComparer(Of Double)
-        Public Overloads Function Equals(x As Double, y As Double) As Boolean Implements IEqualityComparer(Of Double).Equals
-            Return Math.Abs(x - y) < 0.000001
-        End Function
-        Public Overloads Function GetHashCode(obj As Double) As Integer Implements IEqualityComparer(Of Double).GetHashCode
-            Return 0
-        End Function
-    End Class
 
     'The program's own rules, in this process: the default FrmMain's drawing holds the project.
     Private Function OpenProject(Optional ByVal with_paper As Boolean = True) As VectorDraw.Professional.vdObjects.vdDocument
