@@ -35,29 +35,9 @@ Partial Module Module1
                 layer.Update()
             End If
 
-            'Add paper rect.
-            paper_rect = New vdRect(active_document, New gPoint(x, y), paper_width, paper_height, 0)
-            paper_rect.Layer = layer
-            paper_rect.Label = "PAPER_" & GLB_PageId
-            paper_rect.PenColor = New vdColor(Drawing.Color.Black)
-            paper_rect.PenWidth = 0
-            paper_rect.ShowGrips = False
-            paper_rect.visibility = vdFigure.VisibilityEnum.Visible
-            paper_rect.HighLight = False
-            paper_rect.Update()
-            .ActiveLayOut.Entities.AddItem(paper_rect)
-
-            'Add paper work rect. It starts as large as the paper; the margins are applied below.
-            work_rect = New vdRect(active_document, New gPoint(x, y), paper_width, paper_height, 0)
-            work_rect.Layer = layer
-            work_rect.Label = "PAPERWORKRECT_" & GLB_PageId
-            work_rect.PenColor = New vdColor(Drawing.Color.Gray)
-            work_rect.PenWidth = 0
-            work_rect.ShowGrips = False
-            work_rect.visibility = vdFigure.VisibilityEnum.Visible
-            work_rect.HighLight = False
-            work_rect.Update()
-            .ActiveLayOut.Entities.AddItem(work_rect)
+            'Add paper rect, then the paper work rect. It starts as large as the paper; the margins are applied below.
+            paper_rect = AddPaperRect(active_document, layer, "PAPER_" & GLB_PageId, Drawing.Color.Black, x, y, paper_width, paper_height)
+            work_rect = AddPaperRect(active_document, layer, "PAPERWORKRECT_" & GLB_PageId, Drawing.Color.Gray, x, y, paper_width, paper_height)
         End With
         active_document = Nothing
 
@@ -79,6 +59,22 @@ Partial Module Module1
         ' insets the work area and sets the page boundary the background image is fitted to.
         ValidatePaperMargins()
     End Sub
+
+    'A paper rect of the new page on the paper layer, added to the drawing.
+    Private Function AddPaperRect(ByVal active_document As vdDocument, ByVal layer As vdLayer, ByVal label As String, ByVal pen_color As Drawing.Color,
+                                  ByVal x As Double, ByVal y As Double, ByVal rect_width As Double, ByVal rect_height As Double) As vdRect
+        Dim new_rect As New vdRect(active_document, New gPoint(x, y), rect_width, rect_height, 0)
+        new_rect.Layer = layer
+        new_rect.Label = label
+        new_rect.PenColor = New vdColor(pen_color)
+        new_rect.PenWidth = 0
+        new_rect.ShowGrips = False
+        new_rect.visibility = vdFigure.VisibilityEnum.Visible
+        new_rect.HighLight = False
+        new_rect.Update()
+        active_document.ActiveLayOut.Entities.AddItem(new_rect)
+        Return new_rect
+    End Function
 
     ''' <summary>
     ''' Takes the paper rect and the work area out of the drawing and clears their globals and the
