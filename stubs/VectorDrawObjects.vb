@@ -608,12 +608,12 @@ Namespace VectorDraw.Professional.vdCollections
             Next
         End Sub
 
-        ''' <summary>Adds the shown layout entities (visible, layer not frozen) whose box meets (crossing) or
-        ''' lies inside (window) the box around the points.</summary>
+        ''' <summary>Adds the shown layout entities (visible, layer not frozen) on unlocked layers whose box
+        ''' meets (crossing) or lies inside (window) the box around the points.</summary>
         Public Sub [Select](mode As RenderSelect.SelectingMode, points As gPoints)
             Dim area As New Box(points.Items)
             For Each f As vdFigure In Document.ActiveLayOut.Entities.Items
-                If Not f.IsShown() OrElse Items.Contains(f) Then Continue For
+                If Not f.IsShown() OrElse Items.Contains(f) OrElse (f.Layer IsNot Nothing AndAlso f.Layer.Lock) Then Continue For
                 Dim b As Box = f.BoundingBox
                 If b.IsEmpty Then Continue For
                 Dim take As Boolean

@@ -13,8 +13,8 @@ Public Class ConvertTests
 
     ''' <summary>
     ''' An older project: each category a page (PAPER_ and PAPERWORKRECT_ rects on its paper layer, 8.5 x 11
-    ''' at 100, 50 + 20 * category) with a rect on its general layer; the floor plan also a second page at
-    ''' 110 with a text box group, a wall and a background image (width x 2/3 width pixels) on the first page
+    ''' at 0,0, as older projects have it) with a rect on its general layer; the floor plan also a second page at
+    ''' 10,0 with a text box group, a wall and a background image (width x 2/3 width pixels) on the first page
     ''' and an appliance in the gap between the pages; the property objects on layer PROPERTIES.
     ''' </summary>
     Private Shared Function WriteOldProject(ByVal folder As String, Optional ByVal image_width As Integer = 300, Optional ByVal invoice_page As Boolean = True) As String
@@ -27,17 +27,17 @@ Public Class ConvertTests
         Dim categories() As String = {"FLOORPLAN", "DOCUMENT", "INVOICE", "ESTIMATE", "INVENTORY", "LABEL"}
         For i As Integer = 0 To 5
             If categories(i) <> "INVOICE" OrElse invoice_page Then
-                entities.Add(Rect(categories(i) & "_PAPER", 100, 50 + 20 * i, 8.5, 11, "PAPER_" & i), Rect(categories(i) & "_PAPER", 100.5, 50.5 + 20 * i, 7.5, 10, "PAPERWORKRECT_" & i))
+                entities.Add(Rect(categories(i) & "_PAPER", 0, 0, 8.5, 11, "PAPER_" & i), Rect(categories(i) & "_PAPER", 0.5, 0.5, 7.5, 10, "PAPERWORKRECT_" & i))
             End If
-            entities.Add(Rect(categories(i), 102, 52 + 20 * i, 3, 2), Rect("PROPERTIES", -10, -10, 1, 1, categories(i) & "PROPERTIES", "", "PAPERNAME:string:Generic Letter;PAPERWIDTH:double:8.5;PAPERHEIGHT:double:11;PAPERORIENTATION:int:1;LEFTMARGIN:double:0.5;TOPMARGIN:double:0.25"))
+            entities.Add(Rect(categories(i), 2, 2, 3, 2), Rect("PROPERTIES", -10, -10, 1, 1, categories(i) & "PROPERTIES", "", "PAPERNAME:string:Generic Letter;PAPERWIDTH:double:8.5;PAPERHEIGHT:double:11;PAPERORIENTATION:int:1;LEFTMARGIN:double:0.5;TOPMARGIN:double:0.25"))
         Next
-        entities.Add(Rect("FLOORPLAN_PAPER", 110, 50, 8.5, 11, "PAPER_9"), Rect("APPLIANCES", 108.7, 53, 0.5, 0.5),
-                     <vdLine layer="WALLS" startx="101" starty="52" endx="107" endy="52"/>,
-                     <vdImage layer="FLOORPLAN_BACKGROUNDIMAGE" label="BACKGROUNDIMAGE_1_2_3" url="/plans/plan.pdf,0,0,1,0,2,150" x="101" y="55" width="6" image=<%= image_path %>/>,
-                     <vdText layer="FLOORPLAN" x="111" y="55" height="0.2" text="Two" url=<%= String.Join(D, "TEXTBOX PRIMARY", "B1", "0", "Two lines", "Two lines", "S1", "G1", "P1", "", "", "", "", "", "") %>/>,
-                     <vdText layer="FLOORPLAN" x="111" y="54.7" height="0.2" text="lines" url=<%= String.Join(D, "TEXTBOX SECONDARY", "P1", "S1") %>/>,
-                     Rect("FLOORPLAN", 110.9, 54.5, 2, 1, "", String.Join(D, "TEXTBOX BOUNDRY", "P1", "G1", "B1")),
-                     Rect("FLOORPLAN", 110.9, 54.5, 2, 1, "", String.Join(D, "TEXTBOX BACKGROUND", "P1", "B1", "0", "G1")),
+        entities.Add(Rect("FLOORPLAN_PAPER", 10, 0, 8.5, 11, "PAPER_9"), Rect("APPLIANCES", 8.7, 3, 0.5, 0.5),
+                     <vdLine layer="WALLS" startx="1" starty="2" endx="7" endy="2"/>,
+                     <vdImage layer="FLOORPLAN_BACKGROUNDIMAGE" label="BACKGROUNDIMAGE_1_2_3" url="/plans/plan.pdf,0,0,1,0,2,150" x="1" y="5" width="6" image=<%= image_path %>/>,
+                     <vdText layer="FLOORPLAN" x="11" y="5" height="0.2" text="Two" url=<%= String.Join(D, "TEXTBOX PRIMARY", "B1", "0", "Two lines", "Two lines", "S1", "G1", "P1", "", "", "", "", "", "") %>/>,
+                     <vdText layer="FLOORPLAN" x="11" y="4.7" height="0.2" text="lines" url=<%= String.Join(D, "TEXTBOX SECONDARY", "P1", "S1") %>/>,
+                     Rect("FLOORPLAN", 10.9, 4.5, 2, 1, "", String.Join(D, "TEXTBOX BOUNDRY", "P1", "G1", "B1")),
+                     Rect("FLOORPLAN", 10.9, 4.5, 2, 1, "", String.Join(D, "TEXTBOX BACKGROUND", "P1", "B1", "0", "G1")),
                      Rect("PROPERTIES", -10, -10, 1, 1, "PROJECTINFOPROPERTIES", "", "MEASUREMENTSCALE:int:0;SCALERATIO:point:1 48 0"),
                      Rect("PROPERTIES", -10, -10, 1, 1, "VERSIONINFOPROPERTIES", "", "FILEVERSION:double:1.2;DESIGNPLATFORM:int:0;EDITLOCKLEVEL:int:0;PRINTLOCKLEVEL:int:0;" &
                           "EXPORTLOCKLEVEL:int:0;FLAGBITS:int:0;EXTRALONG1:int:0;EXTRALONG2:int:0;EXTRADOUBLE1:double:0;EXTRADOUBLE2:double:0;INVENTORYINDEXSTRING:string:1,2,3;" &
@@ -72,7 +72,7 @@ Public Class ConvertTests
         Assert.Contains("[Sub Startup]" & vbLf & "Start=1" & vbLf & "Completed=1", run.Results.Replace(vbCr, ""))
         Assert.Contains("LabelProgress.Text=Converting LABEL page 1 of 1" & vbLf & "ProgressBarProgress.Value=16" & vbLf & "ProgressBarProgress.Properties.Maximum=16" & vbLf & "PanelProgress.Visible=True", run.Log.Replace(vbCr, ""))
         Assert.StartsWith("Result:0" & vbCrLf & "ResultMsg:" & vbCrLf & "Files:", File.ReadAllText(Path.Combine(run.Folder, "data.txt")))
-        'The floor plan's first page: its tiles, and its entities moved by -100, -50 onto its layers.
+        'The floor plan's first page at 0,0: its tiles, and its entities left in place on its layers.
         Dim page_id As String = Path.GetFileName(Directory.GetDirectories(run.TilesPath).Single)
         Assert.Equal(6, Directory.GetFiles(Path.Combine(run.TilesPath, page_id, "Editing")).Length)
         Assert.Equal(6, Directory.GetFiles(Path.Combine(run.TilesPath, page_id, "Final")).Length)
@@ -92,6 +92,10 @@ Public Class ConvertTests
         Dim layers As List(Of String) = converted.<layers>.<layer>.Select(Function(l) l.@name).ToList
         Assert.Empty(layers.Intersect({"FLOORPLAN", "FLOORPLAN_PAPER", "WALLS", "APPLIANCES", "DOCUMENT", "DOCUMENT_PAPER", "LABEL", "LABEL_PAPER"}))
         Assert.Contains("FLOORPLAN_PAPER_" & page_id, layers)
+        'Each new page's PAPER_ and PAPERWORKRECT_ rects on that page's paper layer, also where the old page lay at 0,0.
+        Dim paper_rects As List(Of XElement) = entities.Where(Function(e) CStr(e.@label).StartsWith("PAPER")).ToList
+        Assert.Equal(14, paper_rects.Count)
+        Assert.All(paper_rects, Sub(p) Assert.Contains(p.@layer, layers.Where(Function(l) l.EndsWith("_PAPER_" & p.@label.Split("_"c).Last))))
         Dim version As XElement = entities.Single(Function(e) e.@label = "VERSIONINFOPROPERTIES")
         Assert.Equal("1.3|1|1,2,3|4,5,6", String.Join("|", {"FILEVERSION", "ADDITIONALINVENTORYINDEXESSECTIONCOUNT", "ADDITIONALINVENTORYINDEXESSECTION_1", "ADDITIONALINVENTORYQTYSECTION_1"}.Select(Function(n) version.<xprop>.Single(Function(x) x.@name = n).Value)))
         Assert.Empty(version.<xprop>.Where(Function(x) x.@name = "INVENTORYINDEXSTRING"))
