@@ -258,7 +258,10 @@ Module ConvertProjectModule
                 vdmrect_background = GetTextBoxObjectFromId(FrmMain.VDMain.BaseControl, primary_uniqueid, MLTB_background)
                 vdmtext_secondary = GetSecondaryTextboxes(FrmMain.VDMain.BaseControl, primary_uniqueid)
 
-                Call UpdateTextBoxObjectIds(vdmtext_primary, vdmrect_boundary, vdmrect_background, vdmtext_secondary)
+                ' A text box whose boundary or background rect is missing keeps its ids.
+                If (vdmrect_boundary IsNot Nothing) And (vdmrect_background IsNot Nothing) Then
+                    Call UpdateTextBoxObjectIds(vdmtext_primary, vdmrect_boundary, vdmrect_background, vdmtext_secondary)
+                End If
             End If
         Next counter
         entities = Nothing
@@ -498,6 +501,7 @@ Module ConvertProjectModule
         errlevel = ConvertProjectPages(FrmMain.VDMain.BaseControl, convertprocess_type, temp_str)
         If (errlevel < 0) Then
             ret_string = "No pages were found in the project."
+            If (temp_str > "") Then ret_string = temp_str
             ret_int = -1
             GoTo end_it
         Else
@@ -663,6 +667,7 @@ end_it:
                 ' -1.
                 If (page_boundaries.GetUpperBound(0) = 0) Then
                     errlevel = -1
+                    ret_errstring = "No pages were found in the project."
                     Call WriteToLog("               - ERROR: No pages found.")
                     GoTo end_it
                 End If
@@ -1789,12 +1794,12 @@ end_it:
                     errstr = ClearTileFolder(GLB_TilesPath(0), no_progress)
                     Call WriteToLog("                       - Clear editing tile folder: " & errstr)
                     If (errstr <> "") Then
-                        End
+                        Return errstr
                     End If
                     errstr = ClearTileFolder(GLB_TilesPath(1), no_progress)
                     Call WriteToLog("                       - Clear final tile folder: " & errstr)
                     If (errstr <> "") Then
-                        End
+                        Return errstr
                     End If
 
                     ' Both tile sets share one grid, so the row and column counts are stored for
@@ -1939,6 +1944,7 @@ end_it:
                                         Return "Errors occurred while trying to create a final background image file."
                                     End If
                                     Call WriteToLog("                               - SUCCESS")
+                                    myEncoderParameters_One.Dispose()
                                 End Using
                             End Using
                         Next j

@@ -40,6 +40,9 @@ Public Class FormImageViewer
         Catch ex As Exception
 
         End Try
+        ' The image file stays locked until the image is disposed.
+        PictureBoxImage.BackgroundImage = Nothing
+        If PRV_Image IsNot Nothing Then PRV_Image.Dispose()
     End Sub
     Private Sub ButtonOk_Click(sender As Object, e As EventArgs) Handles ButtonOk.Click
         PRV_RetButton = 1
@@ -75,15 +78,16 @@ Public Class FormImageViewer
         Try
             Dim ini_File As New IniFile(GLB_INIFilePath)
 
-            ' FromFile keeps the file locked while PRV_Image holds it.
+            ' FromFile keeps the file locked while PRV_Image holds it, so an earlier image is
+            ' disposed first.
+            If PRV_Image IsNot Nothing Then PRV_Image.Dispose()
             PRV_Image = Image.FromFile(file_path)
             Me.Text = "Image Selector  [ " & IO.Path.GetFileName(file_path) & " ]"
 
             'get current max dpi
-            Using g As Graphics = Graphics.FromImage(PRV_Image)
-                ' Must be set before FillDPIList, which caps the choices at this value.
-                PRV_MaxDPI = g.DpiX
-            End Using
+            ' Must be set before FillDPIList, which caps the choices at this value. The image's
+            ' own resolution is read, as a Graphics cannot be made from an indexed image.
+            PRV_MaxDPI = PRV_Image.HorizontalResolution
 
             'get form size
             FillDPIList()
@@ -133,7 +137,7 @@ Public Class FormImageViewer
             If PRV_MaxDPI = 0 Or PRV_MaxDPI > 899 Then .Items.Add("900 DPI")
 
             Dim max_dpi_value As Integer = Val(.Items(.Items.Count - 1).ToString)
-            If PRV_MaxDPI > max_dpi_value Then .Items.Add(PRV_MaxDPI.ToString)
+            If PRV_MaxDPI > max_dpi_value Then .Items.Add(PRV_MaxDPI.ToString & " DPI")
 
             'enabled
             .Enabled = .Items.Count > 0

@@ -18,6 +18,8 @@ Public Class FormPassword
         Me.Close()
     End Sub
     Private Sub FromPassword_Load(sender As Object, e As EventArgs) Handles Me.Load
+        ' Only Ok clears this, so the close box counts as Cancel.
+        PRV_Canceled = True
         PasswordTextBox.Text = ""
         SetOkbutton()
     End Sub

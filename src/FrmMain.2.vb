@@ -79,6 +79,10 @@ Partial Public Class FrmMain
 
             Me.Enabled = True
 
+            PanelProperties1.Enabled = True
+
+            SetControlsEnabled()
+
             ButtonOk.Enabled = True
 
             ButtonOk.Refresh()
@@ -102,6 +106,10 @@ Partial Public Class FrmMain
                 MsgBox("The following error has occurred while creating the new project data file." & vbCrLf & vbCrLf & ErrorMessage, MsgBoxStyle.Information, "Background Image Editor")
 
                 Me.Enabled = True
+
+                PanelProperties1.Enabled = True
+
+                SetControlsEnabled()
 
                 ButtonOk.Enabled = True
 
@@ -528,8 +536,8 @@ Partial Public Class FrmMain
         vDoc = VDMain.BaseControl.ActiveDocument
 
         ' A larger ViewSize shows more of the drawing. Each step multiplies it by 1.2, capped at
-        ' GLB_MaxViewSize, so 10 becomes 12.
-        If (vDoc.ViewSize > 0.3) Then
+        ' GLB_MaxViewSize, so 10 becomes 12. It also works from the 0.3 floor of zoom in.
+        If (vDoc.ViewSize >= 0.3) Then
 
             Dim newSize As Double
 

@@ -263,6 +263,9 @@ Partial Public Class FrmMain
                                           MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "Password Protected")
                                ElseIf BusyError <= "" Then
                                    DrawBackgroundImage = True
+                               Else
+                                   ' Shown with the other load errors once the controls are back.
+                                   ErrorMessage = BusyError
                                End If
                                '
                                ShowPanelStaus(False, "", 0, 0, 0)
@@ -458,7 +461,7 @@ Partial Public Class FrmMain
        RemoveBackgroundImage()
        ClearTileFolder(GLB_TilesTempPath, False)
        '
-       SetWindowLongPtr(0, WindowLongFlags.GWLP_HWNDPARENT, GLB_AppProcessHandle)
+       SetWindowLongPtr(Me.Handle, WindowLongFlags.GWLP_HWNDPARENT, GLB_AppProcessHandle)
        IniF.WriteString("Form Events", "Closing Completed", "1", "")
        '
    End Sub

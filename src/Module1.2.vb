@@ -910,15 +910,13 @@ Partial Module Module1
         ' property both return Nothing.
         tmp_xprop = vd_rect.XProperties.FindName(Trim(xprop_name))
         If Not (tmp_xprop Is Nothing) Then
-            Using tmp_xprop
-                ' An index of 0 returns the whole value. Any other index picks that 1-based part
-                ' of the value.
-                If parsestring_index <> 0 Then
-                    Return GetStringPartFromStringByPosition(tmp_xprop.PropValue, parsestring_index, parsestring_delimiter)
-                Else
-                    Return tmp_xprop.PropValue
-                End If
-            End Using
+            ' The property stays the rectangle's, so it is not disposed. An index of 0 returns
+            ' the whole value. Any other index picks that 1-based part of the value.
+            If parsestring_index <> 0 Then
+                Return GetStringPartFromStringByPosition(tmp_xprop.PropValue, parsestring_index, parsestring_delimiter)
+            Else
+                Return tmp_xprop.PropValue
+            End If
         Else
             Return Nothing
         End If

@@ -192,8 +192,8 @@ Partial Module Module1
             remaining = delay - (now_seconds - start)
         Else
             ' A start later than now is taken as a wrap past midnight. With start 86390, now 5 and
-            ' delay 20, remaining is 20 - (9 + 5) = 6, so it has not elapsed.
-            remaining = delay - (86399 - start + now_seconds)
+            ' delay 20, remaining is 20 - (10 + 5) = 5, so it has not elapsed.
+            remaining = delay - (86400 - start + now_seconds)
         End If
         Return remaining <= 0
     End Function
@@ -304,9 +304,9 @@ Partial Module Module1
                         ' Rounding to 6 places, away from zero, through Decimal clears floating
                         ' noise before the next step is found. For example, 44.99999999997 becomes
                         ' 45.
-                        cur_angle = CDbl(Decimal.Round(CDec(RadiansToDegrees(vd_insert.Rotation)), 6, MidpointRounding.AwayFromZero))
-                        ' cur_angle is read from the insert, which is only updated after the loop.
-                        ' So each repeat turns the rectangle by the same step_angle again.
+                        cur_angle = CDbl(Decimal.Round(CDec(RadiansToDegrees(vd_rect.Rotation)), 6, MidpointRounding.AwayFromZero))
+                        ' cur_angle is read from the rectangle, which each repeat turns, as the
+                        ' insert is only updated after the loop.
                         step_angle = RWP564.RWPDLL.RotateToNextDegreeValue(cur_angle, rotate_degrees) - cur_angle
                         Using rotate_matrix As New Matrix()
                             rotate_matrix.TranslateMatrix(-1 * mid_point)

@@ -14,6 +14,7 @@ Partial Module Module1
     Public Function ClearTileFolder(ByVal tile_path As String,
                                     Optional no_progress As Boolean = False) As String
         Try
+            Dim errstr As String = ""
 
             ' A Nothing path throws on Trim; the exception is caught and its message returned.
             If tile_path.Trim = "" Then Return "Tile path not specified."
@@ -22,21 +23,23 @@ Partial Module Module1
 
             'get tile.dat
             For Each filePath In IO.Directory.EnumerateFiles(tile_path, "*_Tiles.dat")
-                ' The result of DeleteFile is not checked, so a file that cannot be deleted is
-                ' skipped and progress still advances.
-                DeleteFile(filePath)
+                ' A file that cannot be deleted stops the clearing with its error.
+                errstr = DeleteFile(filePath)
+                If errstr > "" Then Return errstr
                 If Not no_progress Then IncrementProgressbar(1)
             Next
 
             'erase all tile files
             For Each filePath In IO.Directory.EnumerateFiles(tile_path, "*.jpg")
-                DeleteFile(filePath)
+                errstr = DeleteFile(filePath)
+                If errstr > "" Then Return errstr
                 If Not no_progress Then IncrementProgressbar(1)
             Next
 
             'Erase all aditional pdf files
             For Each filePath In IO.Directory.EnumerateFiles(tile_path, "*.pdf")
-                DeleteFile(filePath)
+                errstr = DeleteFile(filePath)
+                If errstr > "" Then Return errstr
                 If Not no_progress Then IncrementProgressbar(1)
             Next
 
@@ -174,7 +177,7 @@ Partial Module Module1
                         clippingBox.TransformBy(.ActiveDocument.ActiveLayOut.World2ViewMatrix)
 
                         .ActiveDocument.ActiveLayOut.RenderToGraphics(graphic, clippingBox, bitmap.Width, bitmap.Height)
-                        Dim myEncoderParameter As New System.Drawing.Imaging.EncoderParameter(System.Drawing.Imaging.Encoder.Quality, 300L)
+                        Dim myEncoderParameter As New System.Drawing.Imaging.EncoderParameter(System.Drawing.Imaging.Encoder.Quality, 100L)
                         Dim myImageCodecInfo As ImageCodecInfo = GetEncoderInfo("image/jpeg")
 
                         Dim myEncoderParameters As New EncoderParameters(1)
@@ -186,9 +189,10 @@ Partial Module Module1
                 End Using
             Catch ex As Exception
                 MsgBox("ex error: " & ex.Message)
+                Return ex.Message
             End Try
         End With
-        ' Always returns an empty string; errors are only reported through the message box.
+        ' An empty string is success; an error is shown in a message box and returned above.
         Return ""
     End Function
     Public Function LoadBackgroundImage(ByRef vd_pro As VectorDrawBaseControl,
@@ -481,7 +485,7 @@ Partial Module Module1
 
                             'change the width again when the width is smaller than the current tile width
                             If tile_width > page_width Then tile_width = page_width
-                            IncrementProgressbar(1)
+                            If increment_progressbar Then IncrementProgressbar(1)
                         Next
                         'increment the y origin
                         tile_y = tile_y + tile_height

@@ -86,7 +86,8 @@ Partial Module Module1
                 ' The line order written here is the order ReadTilesDataFile reads back, one value
                 ' per line, so adding, removing or reordering a field means changing both
                 ' functions together. Index 0 of the row, column and DPI arrays holds the editing
-                ' tiles and index 1 holds the final result.
+                ' tiles and index 1 holds the final result. Decimals are written with a dot, as Val
+                ' reads them.
                 line_value = "1.0" & vbCrLf _
                     & GLB_DataGUID & vbCrLf _
                     & GLB_PageId & vbCrLf _
@@ -95,14 +96,14 @@ Partial Module Module1
                     & GLB_TilesDPI(0).ToString & vbCrLf _
                     & GLB_SourceImagePath & vbCrLf _
                     & GLB_SourceImagePageNumber.ToString & vbCrLf _
-                    & GLB_SourceImageScale.ToString & vbCrLf _
-                    & GLB_SourceImageRotation.ToString & vbCrLf _
-                    & GLB_SourceImageX.ToString & vbCrLf _
-                    & GLB_SourceImageY.ToString & vbCrLf _
-                    & GLB_SourceImageCropBox.X.ToString & vbCrLf _
-                    & GLB_SourceImageCropBox.Y.ToString & vbCrLf _
-                    & GLB_SourceImageCropBox.Width.ToString & vbCrLf _
-                    & GLB_SourceImageCropBox.Height.ToString & vbCrLf _
+                    & GLB_SourceImageScale.ToString(Globalization.CultureInfo.InvariantCulture) & vbCrLf _
+                    & GLB_SourceImageRotation.ToString(Globalization.CultureInfo.InvariantCulture) & vbCrLf _
+                    & GLB_SourceImageX.ToString(Globalization.CultureInfo.InvariantCulture) & vbCrLf _
+                    & GLB_SourceImageY.ToString(Globalization.CultureInfo.InvariantCulture) & vbCrLf _
+                    & GLB_SourceImageCropBox.X.ToString(Globalization.CultureInfo.InvariantCulture) & vbCrLf _
+                    & GLB_SourceImageCropBox.Y.ToString(Globalization.CultureInfo.InvariantCulture) & vbCrLf _
+                    & GLB_SourceImageCropBox.Width.ToString(Globalization.CultureInfo.InvariantCulture) & vbCrLf _
+                    & GLB_SourceImageCropBox.Height.ToString(Globalization.CultureInfo.InvariantCulture) & vbCrLf _
                     & GLB_TileSize.ToString & vbCrLf _
                     & GLB_TileDirection.ToString & vbCrLf _
                     & GLB_TileJPGQuality.ToString & vbCrLf _
@@ -333,7 +334,7 @@ Partial Module Module1
 
                     Dim tmp_vd_layer As vdPrimaries.vdLayer = .ActiveDocument.Layers.FindName(layer_name)
                     If tmp_vd_layer Is Nothing Then 'layer not found so create it
-                        tmp_vd_layer = New vdPrimaries.vdLayer(.ActiveDocument, "0")
+                        tmp_vd_layer = New vdPrimaries.vdLayer(.ActiveDocument, layer_name)
                         .ActiveDocument.Layers.AddItem(tmp_vd_layer)
                     End If
 
@@ -525,7 +526,7 @@ Partial Module Module1
 
             Dim orthomode As Integer
 
-            If GetAsyncKeyState(Keys.ShiftKey) = 1 Then
+            If GetAsyncKeyState(Keys.ShiftKey) <> 0 Then
                 orthomode = -1 'orthomode on
             Else
                 orthomode = -2 'orthomode off

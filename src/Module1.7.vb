@@ -474,9 +474,13 @@ Partial Module Module1
                     End If
                     s = CreateTilesDataFile()
                 End If
+                ' A failed pass ends the build with its error.
+                If s > "" Then Exit For
             Next
+            ' The data file is written again with the GUID taken last, so the two still match.
             If (s = "") AndAlso (GLB_Modified) Then
                 GLB_DataGUID = Guid.NewGuid.ToString("B")
+                s = CreateTilesDataFile()
             End If
         Catch ex As Exception
             Return ex.Message

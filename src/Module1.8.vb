@@ -78,8 +78,8 @@ Partial Module Module1
             If intersection.Height = 0 Then
                 If frm_rect.Location.Y + frm_rect.Height - 1 < form_screen.Bounds.Top + min_visiblepixels Then
                     frm_rect.Location = New POINT(frm_rect.Location.X, form_screen.Bounds.Top + min_visiblepixels - frm_rect.Height)
-                ElseIf frm_rect.Location.Y > form_screen.Bounds.Height - min_visiblepixels Then
-                    frm_rect.Location = New POINT(frm_rect.Location.X, form_screen.Bounds.Height - min_visiblepixels)
+                ElseIf frm_rect.Location.Y > form_screen.Bounds.Bottom - min_visiblepixels Then
+                    frm_rect.Location = New POINT(frm_rect.Location.X, form_screen.Bounds.Bottom - min_visiblepixels)
                 End If
             End If
 
@@ -225,10 +225,10 @@ Partial Module Module1
 
             Dim maxpage_count As Integer = .DAGetPageCount(pdf_id)
 
-            If page_number > maxpage_count Then Return "Page number out of range."
+            If page_number > maxpage_count Then .DACloseFile(pdf_id) : Return "Page number out of range."
 
             pdf_pageid = .DAFindPage(pdf_id, page_number)
-            If pdf_pageid = 0 Then Return "Page not found." & vbNewLine
+            If pdf_pageid = 0 Then .DACloseFile(pdf_id) : Return "Page not found." & vbNewLine
 
             pdfpage_width_pre = .DAGetPageWidth(pdf_id, pdf_pageid)
             pdfpage_height_pre = .DAGetPageHeight(pdf_id, pdf_pageid)

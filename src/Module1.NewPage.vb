@@ -391,11 +391,8 @@ Partial Module Module1
                 ' The ratio written is the one ButtonOk_Click checked, read from the controls.
                 temp_str = temp_str & "ScaleRatioRight:" & GetSelectedScaleRatio().ToString(inv) & vbCrLf
 
-                ' BuildAll takes a fresh GLB_DataGUID after it writes the tiles data file, so the
-                ' GUID is read back from that file (empty when there is none).
-                Dim tiles_info As New BackgroundImageTilesInfoType(True)
-                ReadTilesDataFile(Path.Combine(GLB_TilesPagePath, GLB_PageId & "_Tiles.dat"), tiles_info)
-                temp_str = temp_str & "DataGUID:" & tiles_info.GUID & vbCrLf
+                ' The GUID that BuildAll wrote into the tiles data file.
+                temp_str = temp_str & "DataGUID:" & GLB_DataGUID & vbCrLf
 
                 sw.Write(temp_str)
             End Using

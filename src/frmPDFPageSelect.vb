@@ -50,6 +50,8 @@ Public Class FrmPDFPageSelect
   ''' Write errors are swallowed so a failing INI file can never stop the form from closing.
   ''' </summary>
   Private Sub FrmPDFPageSelect_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
+    '----- Ok and Cancel have released the PDF already; the window's close box has not
+    If PRV_PDF IsNot Nothing Then PRV_PDF.DACloseFile(PRV_PDFId)
     Try
       Dim ini_file As New IniFile(Declare_Module.GLB_INIFilePath)
 
@@ -73,6 +75,7 @@ Public Class FrmPDFPageSelect
     PRV_RetHeight = 0
 
     '----- Release the PDF we were holding
+    PRV_PDF.DACloseFile(PRV_PDFId)
     PRV_PDF = Nothing
 
     Me.Close()
@@ -82,6 +85,7 @@ Public Class FrmPDFPageSelect
     PRV_RetTempFilePath = ""
 
     '----- Release the PDF we were holding
+    PRV_PDF.DACloseFile(PRV_PDFId)
     PRV_PDF = Nothing
 
     Me.Close()
@@ -254,7 +258,9 @@ Public Class FrmPDFPageSelect
         ' The HDC has to be released before the Graphics is disposed or used again.
         Graphic.ReleaseHdc()
       End Using
-      ' The bitmap is disposed when this Using ends, so the PictureBox must hold a clone.
+      ' The bitmap is disposed when this Using ends, so the PictureBox must hold a clone; the
+      ' previous clone is disposed first.
+      If PicPDF.BackgroundImage IsNot Nothing Then PicPDF.BackgroundImage.Dispose()
       PicPDF.BackgroundImage = bmpMyImage.Clone
     End Using
 
@@ -262,6 +268,7 @@ Public Class FrmPDFPageSelect
     ShowPanelStaus(False)
   End Sub
   Private Sub ClearDisplay()
+    If PicPDF.BackgroundImage IsNot Nothing Then PicPDF.BackgroundImage.Dispose()
     PicPDF.BackgroundImage = Nothing
     PicPDF.Refresh()
   End Sub
@@ -282,21 +289,21 @@ Public Class FrmPDFPageSelect
     '----- Set the 10's
     If PRV_RetPDFTotalPages > 9 Then
       count = PRV_RetPDFTotalPages - 9
-      If count > 99 Then count = 99
+      If count > 90 Then count = 90
       total_width += (count * PRV_LabelPageNumbers(10).Width)
     End If
 
     '----- Set the 100's
     If PRV_RetPDFTotalPages > 99 Then
       count = PRV_RetPDFTotalPages - 99
-      If count > 999 Then count = 999
+      If count > 900 Then count = 900
       total_width += (count * PRV_LabelPageNumbers(100).Width)
     End If
 
     '----- Set the 1000's
     If PRV_RetPDFTotalPages > 999 Then
       count = PRV_RetPDFTotalPages - 999
-      If count > 9999 Then count = 9999
+      If count > 9000 Then count = 9000
       total_width += (count * PRV_LabelPageNumbers(1000).Width)
     End If
 
@@ -636,9 +643,12 @@ Public Class FrmPDFPageSelect
             dpi = 96
           ElseIf dpi > 72 Then
             dpi = 72
+          Else
+            ShowPanelStaus(False)
+            Return ("The PDF page could not be exported.")
           End If
         End If
-      Loop Until result = 1 Or dpi <= 72
+      Loop Until result = 1
 
       '----- Hide the panel
       ShowPanelStaus(False)
@@ -654,6 +664,8 @@ Public Class FrmPDFPageSelect
     Catch ex As Exception
       ShowPanelStaus(False)
       Return (ex.Message)
+    Finally
+      new_pdf.DACloseFile(open_pdf_file)
     End Try
 
     Return ("")

@@ -14,7 +14,7 @@ Public Class ConvertTests
     ''' <summary>
     ''' An older project: each category a page (PAPER_ and PAPERWORKRECT_ rects on its paper layer, 8.5 x 11
     ''' at 0,0, as older projects have it) with a rect on its general layer; the floor plan also a second page at
-    ''' 10,0 with a text box group, a wall and a background image (width x 2/3 width pixels) on the first page
+    ''' 10,0 with a text box group (and one without its rects), a wall and a background image (width x 2/3 width pixels) on the first page
     ''' and an appliance in the gap between the pages; the property objects on layer PROPERTIES.
     ''' </summary>
     Private Shared Function WriteOldProject(ByVal folder As String, Optional ByVal image_width As Integer = 300, Optional ByVal invoice_page As Boolean = True) As String
@@ -36,6 +36,7 @@ Public Class ConvertTests
                      <vdImage layer="FLOORPLAN_BACKGROUNDIMAGE" label="BACKGROUNDIMAGE_1_2_3" url="/plans/plan.pdf,0,0,1,0,2,150" x="1" y="5" width="6" image=<%= image_path %>/>,
                      <vdText layer="FLOORPLAN" x="11" y="5" height="0.2" text="Two" url=<%= String.Join(D, "TEXTBOX PRIMARY", "B1", "0", "Two lines", "Two lines", "S1", "G1", "P1", "", "", "", "", "", "") %>/>,
                      <vdText layer="FLOORPLAN" x="11" y="4.7" height="0.2" text="lines" url=<%= String.Join(D, "TEXTBOX SECONDARY", "P1", "S1") %>/>,
+                     <vdText layer="FLOORPLAN" x="11" y="3" height="0.2" text="Alone" url=<%= String.Join(D, "TEXTBOX PRIMARY", "B2", "0", "Alone", "Alone", "", "G2", "P2", "", "", "", "", "", "") %>/>,
                      Rect("FLOORPLAN", 10.9, 4.5, 2, 1, "", String.Join(D, "TEXTBOX BOUNDRY", "P1", "G1", "B1")),
                      Rect("FLOORPLAN", 10.9, 4.5, 2, 1, "", String.Join(D, "TEXTBOX BACKGROUND", "P1", "B1", "0", "G1")),
                      Rect("PROPERTIES", -10, -10, 1, 1, "PROJECTINFOPROPERTIES", "", "MEASUREMENTSCALE:int:0;SCALERATIO:point:1 48 0"),
@@ -101,10 +102,12 @@ Public Class ConvertTests
         Assert.Empty(version.<xprop>.Where(Function(x) x.@name = "INVENTORYINDEXSTRING"))
         'The text box group on the second page, with new ids linked to each other.
         Dim urls As List(Of String()) = entities.Where(Function(e) CStr(e.@url).StartsWith("TEXTBOX")).Select(Function(e) e.@url.Split(ChrW(127))).ToList
-        Dim primary() As String = urls.Single(Function(u) u(0) = "TEXTBOX PRIMARY")
+        Dim primary() As String = urls.Single(Function(u) u(0) = "TEXTBOX PRIMARY" AndAlso u(3) = "Two lines")
         Assert.Equal({"TEXTBOX SECONDARY", primary(7), primary(5)}, urls.Single(Function(u) u(0) = "TEXTBOX SECONDARY"))
         Assert.Equal({"TEXTBOX BOUNDRY", primary(7), primary(6), primary(1)}, urls.Single(Function(u) u(0) = "TEXTBOX BOUNDRY"))
         Assert.DoesNotContain("P1", primary)
+        'A text box without its boundary and background rects keeps its ids.
+        Assert.Equal("P2", urls.Single(Function(u) u.Contains("Alone"))(7))
         Dim log As String = File.ReadAllText(Path.Combine(run.Folder, "convert.log"))
         For Each line As String In {"Project conversion started", "      - Version: 1.2", "      - Category Begin: 6", "            - Pass #3 Entities found: 1", "            - Background image found",
                                     "                       - Rows/cols: 2, 3", "ConvertMultiLineTextboxes", "Save project: " & Path.Combine(run.Folder, "converted.vdml"), "      - Result: True", "Return value: 0"}

@@ -38,10 +38,13 @@ Public Class NewPageTests
                      "PaperMarginBottom:1|ScaleRatioRight:150|DataGUID:" & File.ReadAllLines(tiles_dat)(1), String.Join("|", File.ReadAllLines(data_path)))
         Assert.NotEmpty(Directory.GetFiles(Path.Combine(run.TilesPath, "7", "Final"), "7_*_Tile.jpg"))
 
-        'The margins and the custom scale ratio come back at the next start; closing without OK asks first.
+        'The margins and the custom scale ratio come back at the next start; a data file that cannot be written gives the
+        'controls back; closing without OK asks first.
         run = New HostRun().Run(String.Format(Import, Pdf(0)) & "log txtMarginHorizontal.Text|log ComboBoxScaleRatio.Text|log TextEditScaleRatioRight.Text|" &
-            "answer No|close|log Form.Text|close", "ProcessType=1", ini)
+            "click ButtonOk|log PanelProperties1.Enabled|log PanelProperties7.Enabled|answer No|close|log Form.Text|close", "ProcessType=1", ini,
+            "ReturnDataFilePath=" & Path.Combine(Folder, "none", "data.txt"))
         For Each line As String In {"txtMarginHorizontal.Text=2""", "ComboBoxScaleRatio.Text=Custom Scale Ratio", "TextEditScaleRatioRight.Text=150",
+                                    "PanelProperties1.Enabled=True" & vbLf & "PanelProperties7.Enabled=True",
                                     "MSGBOX|Cancel New Page|Do you wish to cancel the new page?" & vbLf & "Form.Text=New Page From PDF"}
             Assert.Contains(line & vbLf, Lines(run))
         Next

@@ -187,7 +187,11 @@ Public Class PdfBackgroundTests
     <Fact>
     Public Sub TheDataFileReadsBackAsWritten()
         Dim folder As String = SetBuildGlobals()
+        'Written where a comma is the decimal separator, read back the same.
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
         Assert.Equal("", Module1.CreateTilesDataFile())
+        Threading.Thread.CurrentThread.CurrentCulture = culture
         Dim info As BackgroundImageTilesInfoType
         Assert.Equal("", Module1.ReadTilesDataFile(Path.Combine(folder, "7_Tiles.dat"), info))
         Assert.Equal({"1", GLB_DataGUID, "7", "1", "2", "96", "/plans/floor.pdf", "2", "0.25", "1.5", "1.25", "-2.5", "{X=10,Y=20,Width=600,Height=700}", "500", "1", "80", "3", "4", "200"},

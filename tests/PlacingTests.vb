@@ -55,15 +55,16 @@ Public Class PlacingTests
         Dim place As String = "|log " & Outline & ".x|log " & Outline & ".y|"
         Dim run As HostRun = RunPlaced(Import & "log VDMain.BaseControl.ActiveDocument.ActiveLayOut.PixelSize" & place &
             "drag ToolStripPositionMoveLeft" & Press & "drag ToolStripPositionMoveUp" & Press.TrimEnd("|"c) & place & "key VDMain.BaseControl Left" & place &
-            "key VDMain.BaseControl Down" & place & "drag ToolStripPositionMoveRight 8 8 8 8 1000" & place & "drag VDMain.BaseControl 300 324 350 300 500" & place &
+            "key VDMain.BaseControl Down" & place & "drag ToolStripPositionMoveRight 8 8 8 8 1000" & place & "drag VDMain.BaseControl 300 324 350 300 500" & place & "drag VDMain.BaseControl 350 300 400 276 500 Shift_L" & place &
             "log " & Image & ".x|log " & Image & ".y|log GLB_OutlineRect.Height|log LabelPositionLeft.Text|log LabelPositionTop.Text|click ButtonOk")
         Dim pixel As Double = Numbers(run, "VDMain.BaseControl.ActiveDocument.ActiveLayOut.PixelSize")(0)
         Dim xs() As Double = Numbers(run, Outline & ".x"), ys() As Double = Numbers(run, Outline & ".y")
-        'Left and up by a click each, left and down by a key each, right while held, then dragged 50 pixels right and 24 up.
+        'Left and up by a click each, left and down by a key each, right while held, then dragged 50 pixels right and 24 up,
+        'then the same with Shift held: only along the axis that moved most.
         Dim held As Double = Steps(xs, pixel)(3)
         Assert.True(held > 1 AndAlso held = Math.Round(held), "held: " & held)
-        Assert.Equal({-1, -1, 0, held, 50}, Steps(xs, pixel))
-        Assert.Equal({1.0, 0, -1, 0, 24}, Steps(ys, pixel))
+        Assert.Equal({-1, -1, 0, held, 50, 50}, Steps(xs, pixel))
+        Assert.Equal({1.0, 0, -1, 0, 24, 0}, Steps(ys, pixel))
         Assert.Equal(xs.Last, Numbers(run, Image & ".x")(0), 9)
         Assert.Equal(ys.Last, Numbers(run, Image & ".y")(0), 9)
         Assert.Equal(Inches(xs.Last), Logged(run, "LabelPositionLeft.Text")(0))

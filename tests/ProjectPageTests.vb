@@ -50,9 +50,11 @@ Public Class ProjectPageTests
         Dim run As HostRun = New HostRun().Run("click ToolStripButtonZoomIn|log VDMain.BaseControl.ActiveDocument.ViewSize|" &
             "click ToolStripButtonZoomOut|click ToolStripButtonZoomOut|log VDMain.BaseControl.ActiveDocument.ViewSize|" &
             "click ToolStripButtonZoomFit|log VDMain.BaseControl.ActiveDocument.ViewSize|wheel VDMain.BaseControl 120|" &
+            "log VDMain.BaseControl.ActiveDocument.ViewSize|set VDMain.BaseControl.ActiveDocument.ViewSize=0.3|click ToolStripButtonZoomOut|" &
             "log VDMain.BaseControl.ActiveDocument.ViewSize|close", "ProjectPath=" & Samples.WriteLetterProject(Folder), "MouseWheelDirection=-1")
         Dim sizes() As Double = run.Log.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(l) Double.Parse(l.Substring(l.IndexOf("="c) + 1), Globalization.CultureInfo.InvariantCulture)).ToArray
-        Assert.Equal({11 / 1.2, 11 * 1.2, 11, 11 / 1.2}, sizes, New Near)
+        'Zoom out also works from zoom in's floor of 0.3.
+        Assert.Equal({11 / 1.2, 11 * 1.2, 11, 11 / 1.2, 0.36}, sizes, New Near)
     End Sub
 
     'The program's own rules, in this process: the default FrmMain's drawing holds the project.
