@@ -97,6 +97,7 @@ Partial Class FrmMain
     Friend WithEvents ToolStripPositionAlignCenter As System.Windows.Forms.ToolStripButton
     Friend WithEvents LabelAngle As System.Windows.Forms.Label
     Friend WithEvents ToolStripButtonRotateCCW1 As System.Windows.Forms.ToolStripButton
+    Public WithEvents ToolStripButtonRotateCCW15 As ToolStripButton
     Friend WithEvents ToolStripButtonRotateCCW45 As System.Windows.Forms.ToolStripButton
     Friend WithEvents ToolStripButtonRotateCCW90 As System.Windows.Forms.ToolStripButton
     Friend WithEvents NumericUpDownRotation As System.Windows.Forms.NumericUpDown

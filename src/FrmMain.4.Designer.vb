@@ -1,6 +1,0 @@
-Partial Class FrmMain
-    Inherits System.Windows.Forms.Form
-
-
-    Public WithEvents ToolStripButtonRotateCCW15 As ToolStripButton
-End Class
