@@ -29,7 +29,7 @@ Module ConvertProjectModule
     Public Const MLTBURL_Primary_boundaryid As Integer = 2
     Public Const MLTBURL_Primary_verticaljustify As Integer = 3
     Public Const MLTBURL_Primary_textstring As Integer = 4
-    Public Const MLTBURL_Primary_formatedtextstring As Integer = 5
+    Public Const MLTBURL_Primary_formattedtextstring As Integer = 5
     Public Const MLTBURL_Primary_secondaryids As Integer = 6
     Public Const MLTBURL_Primary_backgroundid As Integer = 7
     Public Const MLTBURL_Primary_id As Integer = 8
@@ -236,7 +236,7 @@ Module ConvertProjectModule
         Dim text_str As String = ""
 
         Dim counter As Integer = 0
-        Dim temp_layername As String
+        Dim primary_secondaryids As String
 
         Dim primary_uniqueid As String
         Dim vdmtext_primary As vdFigures.vdText = Nothing
@@ -250,7 +250,7 @@ Module ConvertProjectModule
                 vdmtext_primary = entities(counter)
 
                 primary_uniqueid = GetStringPartFromStringByPosition(vdmtext_primary.URL, MLTBURL_Primary_id, ChrW(127))
-                temp_layername = GetStringPartFromStringByPosition(vdmtext_primary.URL, MLTBURL_Primary_secondaryids, ChrW(127))
+                primary_secondaryids = GetStringPartFromStringByPosition(vdmtext_primary.URL, MLTBURL_Primary_secondaryids, ChrW(127))
 
                 ' Both rects are found through the primary id stored in their own field 2, not
                 ' through their own ids.
@@ -583,7 +583,7 @@ end_it:
         Dim layer_name_structured As String
         Dim i As Integer
         Dim counter2 As Integer
-        Dim layer_x As Double, layer_y As Double
+        Dim offset_x As Double, offset_y As Double
         Dim page_index As Integer
         Dim temp_filename As String = ""
         Dim new_pagepaper_info As CategoryPagePaperInformationType = New CategoryPagePaperInformationType(True)
@@ -593,7 +593,7 @@ end_it:
         Dim page_paperrects(0) As vdFigures.vdRect
         Dim page_boundaries(0) As Box
         Dim v4_pageinfo(6) As V4_PageInformationType
-        Dim found_backimage As Boolean = False
+        Dim backimage_failed As Boolean = False
         Dim page_entirebox As Box
         Dim handle_array(0) As String
         Dim pass_index As Integer = 0
@@ -833,12 +833,12 @@ end_it:
                         End With '============================================================================================================================================
 
                         'Move each object to the bottom left corner of paper selection in the v4 project.
-                        layer_x = -page_boundaries(page_index).Min.x
+                        offset_x = -page_boundaries(page_index).Min.x
                         ' Every entity selected for this page, including pieces found in empty
                         ' areas, is shifted by the same offset. This puts the page's Min corner at
                         ' 0,0, where CreateCategoryPage placed the new paper rect. Example: a page
                         ' with Min (-12, 30) gives an offset of (12, -30).
-                        layer_y = -page_boundaries(page_index).Min.y
+                        offset_y = -page_boundaries(page_index).Min.y
 
                         'Create selection boundaries.
                         page_points = New gPoints()
@@ -976,12 +976,12 @@ end_it:
                                                 ' later.
                                                 Call AddToFilesCreatedArray(temp_filename)
 
-                                                If (Not found_backimage) Then
-                                                    ' found_backimage latches true at the first failed
+                                                If (Not backimage_failed) Then
+                                                    ' backimage_failed latches true at the first failed
                                                     ' tile rebuild. At the end it produces the reload
                                                     ' message, unless another error message is already
                                                     ' set.
-                                                    found_backimage = (ret_errstring > "")
+                                                    backimage_failed = (ret_errstring > "")
                                                 End If
 
                                                 Call DeleteFile(temp_filename)
@@ -1008,7 +1008,7 @@ end_it:
 
                                 'Move the items to 0, 0 of the new page.
                                 trans = New Matrix()
-                                Call trans.TranslateMatrix(layer_x, layer_y, 0.0)
+                                Call trans.TranslateMatrix(offset_x, offset_y, 0.0)
                                 temp_selection_set.Transformby(trans)
                                 trans = Nothing
                             End Using '===== GetPageSelectionSet() =======================
@@ -1121,7 +1121,7 @@ continue_pagecount:
 
 end_it:
         ' The background image message is used only when no other error text was set.
-        If (ret_errstring = "" And found_backimage = True) Then
+        If (ret_errstring = "" And backimage_failed = True) Then
             ret_errstring = "One or more background images used in the project encountered errors and could not be converted. You will need to reload the background images from the original source PDF file that you used."
         End If
 
@@ -1871,9 +1871,9 @@ end_it:
                             Dim temp_jpgfile As String = ""
                             ' Only the vertical source position passes through GetY with
                             ' GLB_TileDirection. tile_dest_y itself always counts from 0 upward.
-                            Dim ret_src_rect As Rectangle = New Rectangle(tile_source_x, GetY(tile_dest_y, Declare_Module.GLB_TileDirection), tile_width, tile_height)
+                            Dim src_rect As Rectangle = New Rectangle(tile_source_x, GetY(tile_dest_y, Declare_Module.GLB_TileDirection), tile_width, tile_height)
 
-                            Call WriteToLog("                         - Crop rect: " & ret_src_rect.X & ", " & ret_src_rect.Y & ", " & tile_width & ", " & tile_height)
+                            Call WriteToLog("                         - Crop rect: " & src_rect.X & ", " & src_rect.Y & ", " & tile_width & ", " & tile_height)
 
                             Call WriteToLog("                         - Create bitmap")
 
@@ -1884,7 +1884,7 @@ end_it:
 
                                     ' Source and destination rectangles have the same size, so
                                     ' pixels are copied 1:1 without scaling.
-                                    cropped_graphics.DrawImage(img, New Rectangle(0, 0, ret_src_rect.Width, ret_src_rect.Height), ret_src_rect, GraphicsUnit.Pixel)
+                                    cropped_graphics.DrawImage(img, New Rectangle(0, 0, src_rect.Width, src_rect.Height), src_rect, GraphicsUnit.Pixel)
 
                                     'Set image formatting values.
                                     'Create an encoder parameter.
@@ -1993,50 +1993,50 @@ end_it:
 
         project_info = New ProjectMeasurementType(True)
 
-        Dim mleader_config As vdFigures.vdRect
+        Dim projectinfo_object As vdFigures.vdRect
         Dim xprop As vdObjects.vdXProperty
-        mleader_config = GetMainPropertyObject(FrmMain.VDMain.BaseControl, "PROJECTINFOPROPERTIES", 0)
-        Call WriteToLog("      - GetMainPropertyObject = " & Not (mleader_config Is Nothing))
+        projectinfo_object = GetMainPropertyObject(FrmMain.VDMain.BaseControl, "PROJECTINFOPROPERTIES", 0)
+        Call WriteToLog("      - GetMainPropertyObject = " & Not (projectinfo_object Is Nothing))
 
-        If (Not (mleader_config Is Nothing)) Then
-            xprop = mleader_config.XProperties.FindName("MEASUREMENTSCALE")
+        If (Not (projectinfo_object Is Nothing)) Then
+            xprop = projectinfo_object.XProperties.FindName("MEASUREMENTSCALE")
             project_info.MeasurementScale = xprop.PropValue
             Call WriteToLog("      - MeasurementScale: " & project_info.MeasurementScale)
 
-            xprop = mleader_config.XProperties.FindName("SCALERATIO")
+            xprop = projectinfo_object.XProperties.FindName("SCALERATIO")
             ' Pair-valued properties are read element by element, index 0 and index 1.
             project_info.ScaleRatio(0) = xprop.PropValue(0)
             project_info.ScaleRatio(1) = xprop.PropValue(1)
             Call WriteToLog("      - ScaleRatio: " & project_info.ScaleRatio(0) & ":" & project_info.ScaleRatio(1))
 
-            xprop = mleader_config.XProperties.FindName("DISPLAYFORMAT")
+            xprop = projectinfo_object.XProperties.FindName("DISPLAYFORMAT")
             project_info.DefaultMeasurementDisplayFormat(0) = xprop.PropValue(0)
             project_info.DefaultMeasurementDisplayFormat(1) = xprop.PropValue(1)
             Call WriteToLog("      - DefaultMeasurementFormats: " & project_info.DefaultMeasurementDisplayFormat(0) & ", " & project_info.DefaultMeasurementDisplayFormat(1))
-            xprop = mleader_config.XProperties.FindName("DISPLAYFORMATFRACTION")
+            xprop = projectinfo_object.XProperties.FindName("DISPLAYFORMATFRACTION")
             project_info.DefaultMeasurementDisplayFormatFraction = xprop.PropValue
             Call WriteToLog("      - DisplayFormatFraction: " & project_info.DefaultMeasurementDisplayFormatFraction)
-            xprop = mleader_config.XProperties.FindName("DISPLAYFORMATACCURACY")
+            xprop = projectinfo_object.XProperties.FindName("DISPLAYFORMATACCURACY")
             project_info.DefaultMeasurementDisplayFormatAccuracy(0) = xprop.PropValue(0)
             project_info.DefaultMeasurementDisplayFormatAccuracy(1) = xprop.PropValue(1)
             Call WriteToLog("      - DisplayFormatAccuracy: " & project_info.DefaultMeasurementDisplayFormatAccuracy(0) & ", " & project_info.DefaultMeasurementDisplayFormatAccuracy(1))
 
-            xprop = mleader_config.XProperties.FindName("SYMBOLLISTNOFORMAT")
+            xprop = projectinfo_object.XProperties.FindName("SYMBOLLISTNOFORMAT")
             project_info.DefaultSymbolListNoMeasurementFormat(0) = xprop.PropValue(0)
             project_info.DefaultSymbolListNoMeasurementFormat(1) = xprop.PropValue(1)
             Call WriteToLog("      - SymbolListNoFormat: " & project_info.DefaultSymbolListNoMeasurementFormat(0) & ", " & project_info.DefaultSymbolListNoMeasurementFormat(1))
-            xprop = mleader_config.XProperties.FindName("SYMBOLLISTSMALLFORMAT")
+            xprop = projectinfo_object.XProperties.FindName("SYMBOLLISTSMALLFORMAT")
             project_info.DefaultSymbolListSmallMeasurementFormat(0) = xprop.PropValue(0)
             project_info.DefaultSymbolListSmallMeasurementFormat(1) = xprop.PropValue(1)
             Call WriteToLog("      - SymbolListSmallFormat: " & project_info.DefaultSymbolListSmallMeasurementFormat(0) & ", " & project_info.DefaultSymbolListSmallMeasurementFormat(1))
-            xprop = mleader_config.XProperties.FindName("SYMBOLLISTLARGEFORMAT")
+            xprop = projectinfo_object.XProperties.FindName("SYMBOLLISTLARGEFORMAT")
             project_info.DefaultSymbolListLargeMeasurementFormat(0) = xprop.PropValue(0)
             project_info.DefaultSymbolListLargeMeasurementFormat(1) = xprop.PropValue(1)
             Call WriteToLog("      - SymbolListLargeFormat: " & project_info.DefaultSymbolListLargeMeasurementFormat(0) & ", " & project_info.DefaultSymbolListLargeMeasurementFormat(1))
-            xprop = mleader_config.XProperties.FindName("SYMBOLLISTFORMATFRACTION")
+            xprop = projectinfo_object.XProperties.FindName("SYMBOLLISTFORMATFRACTION")
             project_info.DefaultSymbolListMeasurementFormatFraction = xprop.PropValue
             Call WriteToLog("      - SymbolListFormatFraction: " & project_info.DefaultSymbolListMeasurementFormatFraction)
-            mleader_config = Nothing
+            projectinfo_object = Nothing
             xprop = Nothing
         End If
     End Sub
@@ -2175,7 +2175,7 @@ end_it:
         ' exception returns -1.
         Dim counter As Integer
         Dim counter2 As Integer
-        Dim images_total As Integer = 0
+        Dim entities_total As Integer = 0
         Dim vdimage As vdFigures.vdImage = Nothing
 
         Try
@@ -2194,7 +2194,7 @@ end_it:
                         End If
                     Next counter
                 Else
-                    images_total = .Count
+                    entities_total = .Count
                 End If
             End With
 
@@ -2212,7 +2212,7 @@ end_it:
                             End If
                         Next counter
                     Else
-                        images_total = images_total + .Item(counter2).Entities.Count
+                        entities_total = entities_total + .Item(counter2).Entities.Count
                     End If
                 Next counter2
             End With
@@ -2222,7 +2222,7 @@ end_it:
             vdimage = Nothing
         End Try
 
-        Return images_total
+        Return entities_total
     End Function
 
     'Because there are instances where the paper will slice through an object we will need
@@ -2446,101 +2446,101 @@ end_it:
 
         version_info = New V4VersionInfoType(True)
 
-        Dim mleader_config As vdFigures.vdRect
+        Dim versioninfo_object As vdFigures.vdRect
         Dim xprop As vdObjects.vdXProperty
-        mleader_config = GetMainPropertyObject(FrmMain.VDMain.BaseControl, "VERSIONINFOPROPERTIES", 0)
-        Call WriteToLog("      - GetMainPropertyObject = " & Not (mleader_config Is Nothing))
+        versioninfo_object = GetMainPropertyObject(FrmMain.VDMain.BaseControl, "VERSIONINFOPROPERTIES", 0)
+        Call WriteToLog("      - GetMainPropertyObject = " & Not (versioninfo_object Is Nothing))
 
-        If Not (mleader_config Is Nothing) Then
-            xprop = mleader_config.XProperties.FindName("FILEVERSION")
+        If Not (versioninfo_object Is Nothing) Then
+            xprop = versioninfo_object.XProperties.FindName("FILEVERSION")
             version_info.FileVersion = xprop.PropValue
 
-            xprop = mleader_config.XProperties.FindName("DESIGNPLATFORM")
+            xprop = versioninfo_object.XProperties.FindName("DESIGNPLATFORM")
             version_info.DesignPlatform = xprop.PropValue
 
-            xprop = mleader_config.XProperties.FindName("EDITLOCKLEVEL")
+            xprop = versioninfo_object.XProperties.FindName("EDITLOCKLEVEL")
             version_info.EditLockLevel = xprop.PropValue
 
-            xprop = mleader_config.XProperties.FindName("PRINTLOCKLEVEL")
+            xprop = versioninfo_object.XProperties.FindName("PRINTLOCKLEVEL")
             version_info.PrintLockLevel = xprop.PropValue
 
-            xprop = mleader_config.XProperties.FindName("EXPORTLOCKLEVEL")
+            xprop = versioninfo_object.XProperties.FindName("EXPORTLOCKLEVEL")
             version_info.ExportLockLevel = xprop.PropValue
 
-            xprop = mleader_config.XProperties.FindName("OWNERNAME")
+            xprop = versioninfo_object.XProperties.FindName("OWNERNAME")
             version_info.OwnerName = xprop.PropValue
-            xprop = mleader_config.XProperties.FindName("OWNERCOMPANY")
+            xprop = versioninfo_object.XProperties.FindName("OWNERCOMPANY")
             version_info.OwnerCompany = xprop.PropValue
-            xprop = mleader_config.XProperties.FindName("OWNERADDRESS1")
+            xprop = versioninfo_object.XProperties.FindName("OWNERADDRESS1")
             version_info.OwnerAddress1 = xprop.PropValue
-            xprop = mleader_config.XProperties.FindName("OWNERADDRESS2")
+            xprop = versioninfo_object.XProperties.FindName("OWNERADDRESS2")
             version_info.OwnerAddress2 = xprop.PropValue
-            xprop = mleader_config.XProperties.FindName("OWNERADDRESS3")
+            xprop = versioninfo_object.XProperties.FindName("OWNERADDRESS3")
             version_info.OwnerAddress3 = xprop.PropValue
-            xprop = mleader_config.XProperties.FindName("OWNERADDRESS4")
+            xprop = versioninfo_object.XProperties.FindName("OWNERADDRESS4")
             version_info.OwnerAddress4 = xprop.PropValue
-            xprop = mleader_config.XProperties.FindName("OWNERPHONE")
+            xprop = versioninfo_object.XProperties.FindName("OWNERPHONE")
             version_info.OwnerPhone = xprop.PropValue
-            xprop = mleader_config.XProperties.FindName("OWNEREMAIL")
+            xprop = versioninfo_object.XProperties.FindName("OWNEREMAIL")
             version_info.OwnerEMail = xprop.PropValue
-            xprop = mleader_config.XProperties.FindName("OWNERWEB")
+            xprop = versioninfo_object.XProperties.FindName("OWNERWEB")
             version_info.OwnerWEB = xprop.PropValue
-            xprop = mleader_config.XProperties.FindName("OWNERNOTE")
+            xprop = versioninfo_object.XProperties.FindName("OWNERNOTE")
             version_info.OwnerNote = xprop.PropValue
 
-            xprop = mleader_config.XProperties.FindName("CREATENAME")
+            xprop = versioninfo_object.XProperties.FindName("CREATENAME")
             version_info.CreateName = xprop.PropValue
-            xprop = mleader_config.XProperties.FindName("CREATETIME")
+            xprop = versioninfo_object.XProperties.FindName("CREATETIME")
             version_info.CreateTime = xprop.PropValue
-            xprop = mleader_config.XProperties.FindName("CREATEDATE")
+            xprop = versioninfo_object.XProperties.FindName("CREATEDATE")
             version_info.CreateDate = xprop.PropValue
-            xprop = mleader_config.XProperties.FindName("MODIFYNAMES")
+            xprop = versioninfo_object.XProperties.FindName("MODIFYNAMES")
             version_info.ModifyNames = xprop.PropValue
-            xprop = mleader_config.XProperties.FindName("MODIFYTIMES")
+            xprop = versioninfo_object.XProperties.FindName("MODIFYTIMES")
             version_info.ModifyTimes = xprop.PropValue
-            xprop = mleader_config.XProperties.FindName("MODIFYDATES")
+            xprop = versioninfo_object.XProperties.FindName("MODIFYDATES")
             version_info.ModifyDates = xprop.PropValue
 
-            xprop = mleader_config.XProperties.FindName("EDITLOCKPASSWORD")
+            xprop = versioninfo_object.XProperties.FindName("EDITLOCKPASSWORD")
             version_info.AccessPassword(2) = xprop.PropValue
-            xprop = mleader_config.XProperties.FindName("PRINTLOCKPASSWORD")
+            xprop = versioninfo_object.XProperties.FindName("PRINTLOCKPASSWORD")
             version_info.AccessPassword(3) = xprop.PropValue
-            xprop = mleader_config.XProperties.FindName("EXPORTLOCKPASSWORD")
+            xprop = versioninfo_object.XProperties.FindName("EXPORTLOCKPASSWORD")
             version_info.AccessPassword(4) = xprop.PropValue
-            xprop = mleader_config.XProperties.FindName("OWNERINFOPASSWORD")
+            xprop = versioninfo_object.XProperties.FindName("OWNERINFOPASSWORD")
             version_info.AccessPassword(1) = xprop.PropValue
 
-            xprop = mleader_config.XProperties.FindName("FLAGBITS")
+            xprop = versioninfo_object.XProperties.FindName("FLAGBITS")
             version_info.FlagBits = xprop.PropValue
 
-            xprop = mleader_config.XProperties.FindName("EXTRASTRING1")
+            xprop = versioninfo_object.XProperties.FindName("EXTRASTRING1")
             version_info.ExtraString1 = xprop.PropValue
-            xprop = mleader_config.XProperties.FindName("EXTRASTRING2")
+            xprop = versioninfo_object.XProperties.FindName("EXTRASTRING2")
             version_info.ExtraString2 = xprop.PropValue
-            xprop = mleader_config.XProperties.FindName("EXTRALONG1")
+            xprop = versioninfo_object.XProperties.FindName("EXTRALONG1")
             version_info.ExtraLong1 = xprop.PropValue
-            xprop = mleader_config.XProperties.FindName("EXTRALONG2")
+            xprop = versioninfo_object.XProperties.FindName("EXTRALONG2")
             version_info.ExtraLong2 = xprop.PropValue
-            xprop = mleader_config.XProperties.FindName("EXTRADOUBLE1")
+            xprop = versioninfo_object.XProperties.FindName("EXTRADOUBLE1")
             version_info.ExtraDouble1 = xprop.PropValue
-            xprop = mleader_config.XProperties.FindName("EXTRADOUBLE2")
+            xprop = versioninfo_object.XProperties.FindName("EXTRADOUBLE2")
             version_info.ExtraDouble2 = xprop.PropValue
 
-            xprop = mleader_config.XProperties.FindName("INVENTORYINDEXSTRING")
+            xprop = versioninfo_object.XProperties.FindName("INVENTORYINDEXSTRING")
             If Not (xprop Is Nothing) Then
                 version_info.InventoryIndexString = Trim(xprop.PropValue)
             Else
                 version_info.InventoryIndexString = ""
             End If
 
-            xprop = mleader_config.XProperties.FindName("INVENTORYQUANTITYSTRING")
+            xprop = versioninfo_object.XProperties.FindName("INVENTORYQUANTITYSTRING")
             ' The quantity string is kept only when an index string was found.
             If Not (xprop Is Nothing) And version_info.InventoryIndexString > "" Then
                 version_info.InventoryQuantityString = Trim(xprop.PropValue)
             Else
                 version_info.InventoryQuantityString = ""
             End If
-            mleader_config = Nothing
+            versioninfo_object = Nothing
             xprop = Nothing
         End If
     End Sub
@@ -2556,7 +2556,7 @@ end_it:
         Dim count As Long
         Dim starti As Long
         Dim endi As Long
-        Dim Ret_Str As String
+        Dim section_str As String
         Dim ret_long As Long = 0L
         Dim sectioncount As Long = 0L
         Dim xprop As vdObjects.vdXProperty
@@ -2587,13 +2587,13 @@ end_it:
                     endi = Len(data_string)
                 End If
                 ' Mid is 1-based, which is why starti begins at endi + 1.
-                Ret_Str = Mid(data_string, starti, endi - starti + 1)
+                section_str = Mid(data_string, starti, endi - starti + 1)
 
                 xprop = vd_rect.XProperties.FindName(base_propname & "SECTION_" & counter)
                 If (xprop Is Nothing) Then
-                    vd_rect.XProperties.Add(base_propname & "SECTION_" & counter, Ret_Str)
+                    vd_rect.XProperties.Add(base_propname & "SECTION_" & counter, section_str)
                 Else
-                    xprop.PropValue = Ret_Str
+                    xprop.PropValue = section_str
                 End If
                 count = count + 1
             Next

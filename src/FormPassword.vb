@@ -17,7 +17,7 @@ Public Class FormPassword
         PRV_RetPassword = ""
         Me.Close()
     End Sub
-    Private Sub FromPassword_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub FormPassword_Load(sender As Object, e As EventArgs) Handles Me.Load
         ' Only Ok clears this, so the close box counts as Cancel.
         PRV_Canceled = True
         PasswordTextBox.Text = ""

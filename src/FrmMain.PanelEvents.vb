@@ -145,7 +145,7 @@ Partial Public Class FrmMain
 
 #Region "Right Side Panel Controls"
 
-    Private Sub ToolStripPositionAlignUpperRight_MouseDown(sender As Object, e As MouseEventArgs) Handles ToolStripPositionAlignLowerLeft.MouseDown, ToolStripPositionAlignUpperLeft.MouseDown, ToolStripPositionAlignUpperRight.MouseDown, ToolStripPositionAlignLowerRight.MouseDown, ToolStripPositionAlignCenter.MouseDown
+    Private Sub ToolStripPositionAlign_MouseDown(sender As Object, e As MouseEventArgs) Handles ToolStripPositionAlignLowerLeft.MouseDown, ToolStripPositionAlignUpperLeft.MouseDown, ToolStripPositionAlignUpperRight.MouseDown, ToolStripPositionAlignLowerRight.MouseDown, ToolStripPositionAlignCenter.MouseDown
 
         ' The alignment code comes from the clicked button's Tag, so all five buttons share this
         ' handler.
@@ -370,12 +370,12 @@ Partial Public Class FrmMain
 
         sender.enabled = False
 
-        Dim RotationDirection As Single
+        Dim RotationDegrees As Single
         ' The Tag holds the rotation step for this button, so the eight rotate buttons share one
         ' handler.
-        RotationDirection = Val(sender.tag)
+        RotationDegrees = Val(sender.tag)
 
-        RotateOutlineRectProcedure(GLB_OutlineRect, GLB_BackgroundImageInsert, RotationDirection, True, 0, 500, 100)
+        RotateOutlineRectProcedure(GLB_OutlineRect, GLB_BackgroundImageInsert, RotationDegrees, True, 0, 500, 100)
 
         SetSourceImageVariables()
         SetControlsEnabled(-1)
@@ -712,7 +712,7 @@ Partial Public Class FrmMain
         ' replaced by the saved value instead.
         If (ReturnValue = -1.0#) Then
 
-            MsgBox("The horizontal margin value cannot exceed " & GetFormatedTextFromInchesUsingDefaults((GLB_PaperObject.Width / 3)) & "." & vbCrLf & vbCrLf & "Please enter a new margin value.", MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "Margin Error")
+            MsgBox("The horizontal margin value cannot exceed " & GetFormattedTextFromInchesUsingDefaults((GLB_PaperObject.Width / 3)) & "." & vbCrLf & vbCrLf & "Please enter a new margin value.", MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "Margin Error")
 
             txtMarginHorizontal.SelectAll()
             txtMarginHorizontal.Focus()
@@ -729,7 +729,7 @@ Partial Public Class FrmMain
 
         End If
 
-        txtMarginHorizontal.Text = GetFormatedTextFromInchesUsingDefaults(ReturnValue)
+        txtMarginHorizontal.Text = GetFormattedTextFromInchesUsingDefaults(ReturnValue)
         txtMarginHorizontal.Tag = ""
 
         ' One entry sets both the left and right margins.
@@ -797,7 +797,7 @@ Partial Public Class FrmMain
 
         If (ReturnValue = -1.0#) Then
 
-            MsgBox("The vertical margin value cannot exceed " & GetFormatedTextFromInchesUsingDefaults((GLB_PaperObject.Height / 3)) & "." & vbCrLf & vbCrLf & "Please enter a new margin value.", MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "Margin Error")
+            MsgBox("The vertical margin value cannot exceed " & GetFormattedTextFromInchesUsingDefaults((GLB_PaperObject.Height / 3)) & "." & vbCrLf & vbCrLf & "Please enter a new margin value.", MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "Margin Error")
 
             txtMarginVertical.SelectAll()
             txtMarginVertical.Focus()
@@ -815,7 +815,7 @@ Partial Public Class FrmMain
 
         End If
 
-        txtMarginVertical.Text = GetFormatedTextFromInchesUsingDefaults(ReturnValue)
+        txtMarginVertical.Text = GetFormattedTextFromInchesUsingDefaults(ReturnValue)
         txtMarginVertical.Tag = ""
 
         ' One entry sets both the top and bottom margins.

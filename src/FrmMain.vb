@@ -251,24 +251,24 @@ Partial Public Class FrmMain
                        Application.DoEvents()
                        '
                        Dim DrawBackgroundImage As Boolean = False
-                       Dim BusyError As String = ""
+                       Dim SetupError As String = ""
                        '
                        Using FrmPDFSelect1 As FrmPDFPageSelect = FrmPDFPageSelect
                            With FrmPDFPageSelect
-                               BusyError = .Setup(OpenFileDialog1.FileName, "", GLB_TilesDPI(0), False)
+                               SetupError = .Setup(OpenFileDialog1.FileName, "", GLB_TilesDPI(0), False)
                                '
-                               If BusyError = "Incorrect Password" Then
+                               If SetupError = "Incorrect Password" Then
                                    MsgBox("The PDF file you selected is password protected and cannot be used as a source for a background image." & vbNewLine & vbNewLine & _
                                           "Please select a PDF file that is not password protected.", _
                                           MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "Password Protected")
-                               ElseIf BusyError <= "" Then
+                               ElseIf SetupError <= "" Then
                                    DrawBackgroundImage = True
                                Else
                                    ' Shown with the other load errors once the controls are back.
-                                   ErrorMessage = BusyError
+                                   ErrorMessage = SetupError
                                End If
                                '
-                               ShowPanelStaus(False, "", 0, 0, 0)
+                               ShowPanelStatus(False, "", 0, 0, 0)
                                '
                                If DrawBackgroundImage Then
                                    .ShowDialog()
@@ -366,10 +366,10 @@ Partial Public Class FrmMain
                                            RotateOutlineRectProcedure(GLB_OutlineRect, GLB_BackgroundImageInsert, 360 - GLB_PDFRotateValue, False, 0, 500, 100)
                                        End If
                                        '
-                                       Dim WidthHeightRatio As Double = GetBackgroundInsertScaleForPageDimension(0)   'Width
-                                       Dim HeightWidthRatio As Double = GetBackgroundInsertScaleForPageDimension(1)   'Height
+                                       Dim WidthFitScale As Double = GetBackgroundInsertScaleForPageDimension(0)   'Width
+                                       Dim HeightFitScale As Double = GetBackgroundInsertScaleForPageDimension(1)   'Height
                                        '
-                                       If HeightWidthRatio < WidthHeightRatio Then
+                                       If HeightFitScale < WidthFitScale Then
                                            ToolStripSizeToHeight_Click(Nothing, Nothing)
                                        Else
                                            ToolStripSizeToWidth_Click(Nothing, Nothing)
@@ -403,7 +403,7 @@ Partial Public Class FrmMain
            SetScaleRatioControlsEnabled()
        End If
        ShowPanelProgressbar(False, "", 0, 0, 0)
-       ShowPanelStaus(False, "", 0, 0, 0)
+       ShowPanelStatus(False, "", 0, 0, 0)
        Application.DoEvents()
        SetControlsEnabled(-1)
 
@@ -414,7 +414,7 @@ Partial Public Class FrmMain
        End If
    End Sub
 
-   Sub CheckBoxAreaDrawing_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles CheckBoxAreaStructured.CheckedChanged, CheckBoxAreaPower.CheckedChanged, CheckBoxAreaPlumbing.CheckedChanged, CheckBoxAreaAppliances.CheckedChanged, CheckBoxAreaWalls.CheckedChanged, CheckBoxAreaDrawing.CheckedChanged
+   Sub CheckBoxArea_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles CheckBoxAreaStructured.CheckedChanged, CheckBoxAreaPower.CheckedChanged, CheckBoxAreaPlumbing.CheckedChanged, CheckBoxAreaAppliances.CheckedChanged, CheckBoxAreaWalls.CheckedChanged, CheckBoxAreaDrawing.CheckedChanged
        Dim ch As CheckBox = CType(sender, CheckBox)
        ' The checkbox Tag holds the area index. A non-numeric Tag gives 0.
        Dim AreaIndex As Integer = CInt(Val(ch.Tag))
@@ -482,14 +482,14 @@ Partial Public Class FrmMain
    End Sub
 
    Private Sub PanelBottomBar_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PanelBottomBar.Resize
-       Dim Middle As Integer = 20
+       Dim ButtonGap As Integer = 20
        '
-       Dim TotalButtonWidth As Integer = ButtonOk.Width + Middle + ButtonCancel.Width
+       Dim TotalButtonWidth As Integer = ButtonOk.Width + ButtonGap + ButtonCancel.Width
        ' This centers both buttons with a 20 px gap. For a 400 px panel with two 80 px buttons,
        ' the total is 180, so OK goes at 110 and Cancel at 210.
        ButtonOk.Location = New Point((PanelBottomBar.Width - TotalButtonWidth) / 2, 10)
        '
-       ButtonCancel.Location = New Point(ButtonOk.Left + ButtonOk.Width + Middle, ButtonOk.Top)
+       ButtonCancel.Location = New Point(ButtonOk.Left + ButtonOk.Width + ButtonGap, ButtonOk.Top)
    End Sub
 
 End Class

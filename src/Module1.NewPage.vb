@@ -210,14 +210,14 @@ Partial Module Module1
     Public Sub SetMarginLabels()
         With FrmMain
             If (GLB_PaperMarginLeft > 0) Then
-                .txtMarginHorizontal.Text = GetFormatedTextFromInchesUsingDefaults(GLB_PaperMarginLeft)
+                .txtMarginHorizontal.Text = GetFormattedTextFromInchesUsingDefaults(GLB_PaperMarginLeft)
             Else
                 .txtMarginHorizontal.Text = ""
             End If
             .txtMarginHorizontal.Tag = .txtMarginHorizontal.Text
 
             If (GLB_PaperMarginTop > 0) Then
-                .txtMarginVertical.Text = GetFormatedTextFromInchesUsingDefaults(GLB_PaperMarginTop)
+                .txtMarginVertical.Text = GetFormattedTextFromInchesUsingDefaults(GLB_PaperMarginTop)
             Else
                 .txtMarginVertical.Text = ""
             End If

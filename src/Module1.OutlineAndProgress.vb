@@ -18,13 +18,13 @@ Module Module1
         If vd_rect Is Nothing OrElse vd_insert Is Nothing Then Exit Sub
 
         Dim object_org_color As Integer = 0
-        Dim offest_org_rot As Double = 0 'used with object rotation
-        Dim offest_ref_save As New gPoint(0, 0)
-        Dim offest_ref_new As gPoint = Nothing
+        Dim org_rotation As Double = 0 'used with object rotation
+        Dim offset_ref_save As New gPoint(0, 0)
+        Dim offset_ref_new As gPoint = Nothing
         Dim offset_ref_last As gPoint = Nothing
         ' Width over height, kept fixed for the whole drag. For example, 8 wide by 10 high gives
         ' 0.8. A zero height makes this Infinity or NaN rather than an error.
-        Dim proportional_ofs As Double = vd_rect.Width / vd_rect.Height
+        Dim aspect_ratio As Double = vd_rect.Width / vd_rect.Height
         Dim prop_ofs(1) As Double
         Dim temp_width As Double = 0
         Dim temp_height As Double = 0
@@ -47,8 +47,8 @@ Module Module1
         vd_rect.Update()
 
         '* get mouse position and maintain last position
-        offest_ref_new = vd_rect.Document.CCS_CursorPos
-        offset_ref_last = offest_ref_new
+        offset_ref_new = vd_rect.Document.CCS_CursorPos
+        offset_ref_last = offset_ref_new
 
         '* rotation outline object 180* 
         If grip_index = 0 Then
@@ -65,7 +65,7 @@ Module Module1
         End If
 
         '* save the rotation angle since black will be un-rotated
-        offest_org_rot = vd_rect.Rotation
+        org_rotation = vd_rect.Rotation
 
         '* save the object here since it will be modified
         Using vd_rect_orig As vdRect = vd_rect.Clone(Nothing)
@@ -75,7 +75,7 @@ Module Module1
                 '* create the temp outline object
                 vd_rect_calc.PenWidth = 0
                 vd_rect_calc.PenColor.FromRGB(0, 0, 0)
-                vd_rect_calc.Rotation = offest_org_rot
+                vd_rect_calc.Rotation = org_rotation
                 vd_rect_calc.Update()
                 '* change the red object to blue - more user friendly
                 vd_rect.PenColor.FromRGB(0, 0, 255)
@@ -95,52 +95,52 @@ Module Module1
                     Do
                         '* get the current mouse location and calc the offset - proportional is plus or minus
 
-                        offest_ref_new = vd_rect.Document.CCS_CursorPos
+                        offset_ref_new = vd_rect.Document.CCS_CursorPos
                         ' The size is recalculated only when the cursor has moved, so a still
                         ' mouse causes no recalculation or redraw.
-                        If Not offset_ref_last.x = offest_ref_new.x Or
-                                Not offset_ref_last.y = offest_ref_new.y Then
-                            offset_ref_last = offest_ref_new
+                        If Not offset_ref_last.x = offset_ref_new.x Or
+                                Not offset_ref_last.y = offset_ref_new.y Then
+                            offset_ref_last = offset_ref_new
 
                             '* returns plus or minus for both x and y dims
-                            offest_ref_save = GetVDObjectOffsetsFromCursor(vd_rect_calc, offest_ref_new, grip_index, offest_org_rot)
+                            offset_ref_save = GetVDObjectOffsetsFromCursor(vd_rect_calc, offset_ref_new, grip_index, org_rotation)
 
                             If proportional Then
                                 ' With proportional sizing, the outline changes only when the
                                 ' cursor moves on both axes. Movement along a single axis gives a
                                 ' zero offset.
-                                If offest_ref_save.x = 0 Or offest_ref_save.y = 0 Then
-                                    offest_ref_save = New gPoint(0, 0)
+                                If offset_ref_save.x = 0 Or offset_ref_save.y = 0 Then
+                                    offset_ref_save = New gPoint(0, 0)
                                 Else
                                     ' Each axis proposes a size, and the other axis is derived
                                     ' from it at the fixed ratio. With an 8 x 10 outline at ratio
                                     ' 0.8 and an offset of (2, 1), the tests are 10 and 11. The
                                     ' height proposes a width of 11 * 0.8 = 8.8, which is at most
                                     ' 10, so the result is 8.8 x 11. The smaller proposal wins.
-                                    temp_width_test = vd_rect_calc.Width + offest_ref_save.x
-                                    temp_height_test = vd_rect_calc.Height + offest_ref_save.y
-                                    temp_width = temp_height_test * proportional_ofs
-                                    temp_height = temp_width_test / proportional_ofs
+                                    temp_width_test = vd_rect_calc.Width + offset_ref_save.x
+                                    temp_height_test = vd_rect_calc.Height + offset_ref_save.y
+                                    temp_width = temp_height_test * aspect_ratio
+                                    temp_height = temp_width_test / aspect_ratio
                                     If temp_width <= temp_width_test Then
                                         '* need to move the width as the height is less
-                                        offest_ref_save.x = temp_width - vd_rect_calc.Width
-                                        temp_height = temp_width / proportional_ofs
-                                        offest_ref_save.y = temp_height - vd_rect_calc.Height
+                                        offset_ref_save.x = temp_width - vd_rect_calc.Width
+                                        temp_height = temp_width / aspect_ratio
+                                        offset_ref_save.y = temp_height - vd_rect_calc.Height
                                     ElseIf temp_height <= temp_height_test Then
                                         '* need to move the height as the width is less
-                                        offest_ref_save.y = temp_height - vd_rect_calc.Height
-                                        temp_width = temp_height * proportional_ofs
-                                        offest_ref_save.x = temp_width - vd_rect_calc.Width
+                                        offset_ref_save.y = temp_height - vd_rect_calc.Height
+                                        temp_width = temp_height * aspect_ratio
+                                        offset_ref_save.x = temp_width - vd_rect_calc.Width
                                     Else
                                         ' Neither branch fits, so this tick leaves the size
                                         ' unchanged.
-                                        offest_ref_save = New gPoint(0, 0)
+                                        offset_ref_save = New gPoint(0, 0)
                                     End If
                                 End If
                             End If
 
-                            temp_width = vd_rect_calc.Width + offest_ref_save.x
-                            temp_height = vd_rect_calc.Height + offest_ref_save.y
+                            temp_width = vd_rect_calc.Width + offset_ref_save.x
+                            temp_height = vd_rect_calc.Height + offset_ref_save.y
 
                             ' Both dimensions must fall inside the inclusive range. Otherwise the
                             ' whole move is dropped and the outline keeps its last accepted size.
@@ -257,13 +257,13 @@ Module Module1
         vd_rect.visibility = vdFigure.VisibilityEnum.Invisible
         vd_rect.Update()
 
-        Using black_rect As vdRect = vd_rect.Clone(Nothing)
+        Using copy_rect As vdRect = vd_rect.Clone(Nothing)
             '* change the red object to blue - more user friendly
-            black_rect.visibility = vdFigure.VisibilityEnum.Visible
-            black_rect.PenColor.FromRGB(0, 0, 255)
-            black_rect.Update()
-            frmMain.VDMain.BaseControl.ActiveDocument.ActiveLayOut.Entities.AddItem(black_rect)
-            black_rect.Invalidate()
+            copy_rect.visibility = vdFigure.VisibilityEnum.Visible
+            copy_rect.PenColor.FromRGB(0, 0, 255)
+            copy_rect.Update()
+            frmMain.VDMain.BaseControl.ActiveDocument.ActiveLayOut.Entities.AddItem(copy_rect)
+            copy_rect.Invalidate()
 
             Using black_drawselect As New vdSelection("0")
                 black_drawselect.SetUnRegisterDocument(vd_rect.Document)
@@ -328,7 +328,7 @@ Module Module1
                 Loop Until GetMouseButton() <> 1
 
                 ' Removed before the insert is scaled and the outline is shown again.
-                frmMain.VDMain.BaseControl.ActiveDocument.ActiveLayOut.Entities.RemoveItem(black_rect)
+                frmMain.VDMain.BaseControl.ActiveDocument.ActiveLayOut.Entities.RemoveItem(copy_rect)
 
                 '* resize the insert and change position if needed
                 Call ScaleVDInsertToVDRectSize(vd_insert, vd_rect)
@@ -340,7 +340,7 @@ Module Module1
                 frmMain.VDMain.BaseControl.Redraw()
 
             End Using 'black_drawselect
-        End Using 'black_rect
+        End Using 'copy_rect
     End Sub
 
     Sub ScaleVDInsertToVDRectSize(ByRef vd_insert As vdInsert, ByRef vd_rect As vdRect)
@@ -458,7 +458,7 @@ Module Module1
 
     End Sub
 
-    Public Sub ShowPanelStaus(ByVal show_type As Boolean, Optional ByVal panel_text As String = "",
+    Public Sub ShowPanelStatus(ByVal show_type As Boolean, Optional ByVal panel_text As String = "",
                             Optional ByVal position_type As Integer = 0, Optional ByVal x_ofs As Integer = 0,
                             Optional ByVal y_ofs As Integer = 0)
         '* this allows adjusting sizes without a flash image in the upper left hand corner

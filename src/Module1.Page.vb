@@ -53,7 +53,7 @@ Partial Module Module1
     ''' and 1 inches only (27.5"). MeasurementDisplayFormatFraction 1 shows inches as fractions of
     ''' 1/2^accuracy (2' 3 1/2"), otherwise MeasurementDisplayFormatAccuracy is the number of decimals.
     ''' </summary>
-    Public Function GetFormatedTextFromInchesUsingDefaults(ByVal inches As Double) As String
+    Public Function GetFormattedTextFromInchesUsingDefaults(ByVal inches As Double) As String
         Dim accuracy As Integer = Math.Max(0, Math.Min(6, GLB_MeasurementDisplayFormatAccuracy))
         If GLB_MeasurementScale = 1 Then
             Return Math.Round(inches * 25.4, accuracy).ToString(Globalization.CultureInfo.InvariantCulture) & " mm"

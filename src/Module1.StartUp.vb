@@ -35,11 +35,11 @@ Partial Module Module1
             ' Repainting the cover panel now makes it visible during the long load that follows.
             FrmMain.PanelMainCover.Refresh()
 
-            Dim lngErrorCode As String = ""
+            Dim error_message As String = ""
             Dim ds_error As String = ""
             Dim ds_result As Integer = 0
             Dim temp_tiles_array() As TileInfoType
-            Dim gen_tiles_count As Integer = 0
+            Dim progress_steps_count As Integer = 0
             Dim thumbs_count As Integer = 0
             Dim source_tiles_count As Integer = 0
             Dim source_thumbs_count As Integer = 0
@@ -78,19 +78,19 @@ Partial Module Module1
                 End If
                 'Check to be sure that the project path is valid
                 If GLB_ProjectPath.Trim = "" Then
-                    lngErrorCode = "A project path was not specified."
-                    iniFileResults.WriteString("ERROR", "Text", lngErrorCode, "")
+                    error_message = "A project path was not specified."
+                    iniFileResults.WriteString("ERROR", "Text", error_message, "")
                     If GLB_ShowErrorMsg Then
-                        MsgBox(lngErrorCode, vbOKOnly + vbInformation, "" & GLB_AppCaption & " Error")
+                        MsgBox(error_message, vbOKOnly + vbInformation, "" & GLB_AppCaption & " Error")
                     End If
                     FrmMain.Close()
                     Exit Sub
                 End If
                 If Not File.Exists(GLB_ProjectPath) Then
-                    lngErrorCode = "The project specified could not be found."
-                    iniFileResults.WriteString("ERROR", "Text", lngErrorCode, "")
+                    error_message = "The project specified could not be found."
+                    iniFileResults.WriteString("ERROR", "Text", error_message, "")
                     If GLB_ShowErrorMsg Then
-                        MsgBox(lngErrorCode, vbOKOnly + vbInformation, "" & GLB_AppCaption & " Error")
+                        MsgBox(error_message, vbOKOnly + vbInformation, "" & GLB_AppCaption & " Error")
                     End If
                     FrmMain.Close()
                     Exit Sub
@@ -99,20 +99,20 @@ Partial Module Module1
                 'Figure out how many tiles there are and if appropriate how
                 '   many thumbnails. Based on that we will set the progress
                 '   bar.
-                GetDataFileCountInFolder(GLB_TilesPagePath, gen_tiles_count, GLB_PageId & "_Tiles.dat")
-                GetTileFileCountInFolder(GLB_TilesPath(1), gen_tiles_count)
+                GetDataFileCountInFolder(GLB_TilesPagePath, progress_steps_count, GLB_PageId & "_Tiles.dat")
+                GetTileFileCountInFolder(GLB_TilesPath(1), progress_steps_count)
                 GetTileFileCountInFolder(GLB_TilesPath(0), thumbs_count)
                 CalcTilesRowColCount(GLB_TilesDPI(0), GLB_SourceImageCropBox, GLB_TileSize, tiles_row_count, tiles_col_count)
                 source_tiles_count = tiles_row_count * tiles_col_count
                 source_thumbs_count = source_tiles_count
                 gen_thumbs_count = source_tiles_count
-                gen_tiles_count = gen_tiles_count + 1 'adding one for moving the dat file to the temp folder
-                gen_tiles_count = gen_tiles_count + thumbs_count
-                gen_tiles_count = gen_tiles_count + source_tiles_count
-                gen_tiles_count = gen_tiles_count + source_thumbs_count
-                gen_tiles_count = gen_tiles_count + gen_thumbs_count
+                progress_steps_count = progress_steps_count + 1 'adding one for moving the dat file to the temp folder
+                progress_steps_count = progress_steps_count + thumbs_count
+                progress_steps_count = progress_steps_count + source_tiles_count
+                progress_steps_count = progress_steps_count + source_thumbs_count
+                progress_steps_count = progress_steps_count + gen_thumbs_count
 
-                Call SetPanelProgressbar(gen_tiles_count, 500, 74, SystemColors.Control, SystemColors.ControlText, New Font("Microsoft Sans Serif", 11))
+                Call SetPanelProgressbar(progress_steps_count, 500, 74, SystemColors.Control, SystemColors.ControlText, New Font("Microsoft Sans Serif", 11))
                 Call ShowPanelProgressbar(True, "Loading your project into the editor ...", 1, 0, -100)
                 Application.DoEvents()
                 '+ V1019 - Added a short wait to give it the chance to display
@@ -127,10 +127,10 @@ Partial Module Module1
                 'This will open the project in the editor. 
                 With FrmMain.VDMain.BaseControl
                     If Not .ActiveDocument.Open(GLB_ProjectPath) Then
-                        lngErrorCode = "There was a problem loading the project into the editor."
-                        iniFileResults.WriteString("ERROR", "Text", lngErrorCode, "")
+                        error_message = "There was a problem loading the project into the editor."
+                        iniFileResults.WriteString("ERROR", "Text", error_message, "")
                         If GLB_ShowErrorMsg Then
-                            MsgBox(lngErrorCode, vbOKOnly + vbInformation, "" & GLB_AppCaption & " Error")
+                            MsgBox(error_message, vbOKOnly + vbInformation, "" & GLB_AppCaption & " Error")
                         End If
                         FrmMain.Close()
                         Exit Sub
@@ -162,20 +162,20 @@ Partial Module Module1
                 ' category 0 and "PAPER_" plus the page id. For example, page "3" gives
                 ' "FLOORPLAN_PAPER_3".
                 If GLB_PaperObject Is Nothing Then
-                    lngErrorCode = "The paper object could not be found in the project file."
-                    iniFileResults.WriteString("ERROR", "Text", "" & lngErrorCode, "")
+                    error_message = "The paper object could not be found in the project file."
+                    iniFileResults.WriteString("ERROR", "Text", "" & error_message, "")
                     If GLB_ShowErrorMsg Then
-                        MsgBox(lngErrorCode & vbNewLine & vbNewLine & "Error Code: " & GetLayerNameForCategoryType(1, 0, "PAPER_" & GLB_PageId), vbOKOnly + vbInformation, "" & GLB_AppCaption & " Error")
+                        MsgBox(error_message & vbNewLine & vbNewLine & "Error Code: " & GetLayerNameForCategoryType(1, 0, "PAPER_" & GLB_PageId), vbOKOnly + vbInformation, "" & GLB_AppCaption & " Error")
                     End If
                     FrmMain.Close()
                     Exit Sub
                 End If
                 GLB_PaperWorkAreaObject = GetPaperObject(GLB_PageId, True)
                 If GLB_PaperWorkAreaObject Is Nothing Then
-                    lngErrorCode = "The paper work area object could not be found in the project file."
-                    iniFileResults.WriteString("ERROR", "Text", "" & lngErrorCode, "")
+                    error_message = "The paper work area object could not be found in the project file."
+                    iniFileResults.WriteString("ERROR", "Text", "" & error_message, "")
                     If GLB_ShowErrorMsg Then
-                        MsgBox(lngErrorCode, vbOKOnly + vbInformation, "" & GLB_AppCaption & " Error")
+                        MsgBox(error_message, vbOKOnly + vbInformation, "" & GLB_AppCaption & " Error")
                     End If
                     FrmMain.Close()
                     Exit Sub
@@ -618,7 +618,7 @@ Partial Module Module1
 				End If
 
 				'Set the left to be displayed
-				ds_result = GetFormatedTextFromInchesUsingDefaults(Math.Abs(corners(corner_index).X)).Trim
+				ds_result = GetFormattedTextFromInchesUsingDefaults(Math.Abs(corners(corner_index).X)).Trim
 				If corners(corner_index).X < 0 And ds_result > "" Then
 					ds_result = "-" & ds_result
 				End If
@@ -629,7 +629,7 @@ Partial Module Module1
 
 				'top will be the paper height - (rectangle y + rect height)
 				ds_number = sgl_length - (corners(corner_index).Y + vd_rect.Height)
-				ds_result = GetFormatedTextFromInchesUsingDefaults(Math.Abs(ds_number)).Trim
+				ds_result = GetFormattedTextFromInchesUsingDefaults(Math.Abs(ds_number)).Trim
 				If ds_number < 0 And ds_result > "" Then
 					ds_result = "-" & ds_result
 				End If
@@ -655,13 +655,13 @@ Partial Module Module1
 				'   the defaults that we set up in the control panel. 
 
 				Dim temp_string As String
-				temp_string = GetFormatedTextFromInchesUsingDefaults(Math.Abs(vd_rect.Width))
+				temp_string = GetFormattedTextFromInchesUsingDefaults(Math.Abs(vd_rect.Width))
 				If temp_string = "" Then
 					temp_string = "0"
 				End If
 				.LabelSizeWidth.Text = temp_string
 
-				temp_string = GetFormatedTextFromInchesUsingDefaults(Math.Abs(vd_rect.Height))
+				temp_string = GetFormattedTextFromInchesUsingDefaults(Math.Abs(vd_rect.Height))
 				If temp_string = "" Then
 					temp_string = "0"
 				End If

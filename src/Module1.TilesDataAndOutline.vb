@@ -30,7 +30,7 @@ Partial Module Module1
             Dim file_name As String = ""
             ' Tile entries are 1-based, so element 0 stays unused and rows*cols+1 elements are
             ' allocated. A 3x4 grid fills entries 1 to 12.
-            Dim ret_tilesinfo(GLB_TilesRowCount(0) * GLB_TilesColCount(0)) As TileInfoType
+            Dim tiles_info(GLB_TilesRowCount(0) * GLB_TilesColCount(0)) As TileInfoType
             Dim file_info As System.IO.FileInfo
             Dim file_index As Integer = 0
 
@@ -57,10 +57,10 @@ Partial Module Module1
 
                     file_index += 1
 
-                    ret_tilesinfo(file_index).FileName = file_name
+                    tiles_info(file_index).FileName = file_name
                     ' CInt throws an OverflowException for a file larger than Integer.MaxValue
                     ' bytes, and the Catch below turns it into the returned message.
-                    ret_tilesinfo(file_index).FileSize = CInt(file_info.Length)
+                    tiles_info(file_index).FileSize = CInt(file_info.Length)
 
                     ' The Bitmap constructor throws on a file that is not a readable image, and
                     ' that also ends up as the returned message.
@@ -70,8 +70,8 @@ Partial Module Module1
                             Return "The image size of the editing tile '" & file_name & "' is invalid."
                         End If
 
-                        ret_tilesinfo(file_index).TileWidth = bmp.Width
-                        ret_tilesinfo(file_index).TileHeight = bmp.Height
+                        tiles_info(file_index).TileWidth = bmp.Width
+                        tiles_info(file_index).TileHeight = bmp.Height
 
                     End Using
 
@@ -119,10 +119,10 @@ Partial Module Module1
 
                         file_index += 1
 
-                        sw.Write(ret_tilesinfo(file_index).FileName.Trim & vbCrLf)
-                        sw.Write(ret_tilesinfo(file_index).FileSize.ToString & vbCrLf)
-                        sw.Write(ret_tilesinfo(file_index).TileWidth.ToString & vbCrLf)
-                        sw.Write(ret_tilesinfo(file_index).TileHeight.ToString & vbCrLf)
+                        sw.Write(tiles_info(file_index).FileName.Trim & vbCrLf)
+                        sw.Write(tiles_info(file_index).FileSize.ToString & vbCrLf)
+                        sw.Write(tiles_info(file_index).TileWidth.ToString & vbCrLf)
+                        sw.Write(tiles_info(file_index).TileHeight.ToString & vbCrLf)
 
                     Next
                 Next
@@ -421,7 +421,7 @@ Partial Module Module1
 
         Dim total_dim_boxes As Integer = 0
 
-        Dim xx As Integer = 0
+        Dim found_index As Integer = 0
 
         Dim obj_state As Integer = 0
 
@@ -465,9 +465,9 @@ Partial Module Module1
 
                                 ' dim_boxes_added collects the keys seen so far, and a result of 0
                                 ' means this key is new.
-                                xx = IsStringInStringArray(dim_box_value, dim_boxes_added, 0)
+                                found_index = IsStringInStringArray(dim_box_value, dim_boxes_added, 0)
 
-                                If xx = 0 Then 'we added only once for every dim_box_value
+                                If found_index = 0 Then 'we added only once for every dim_box_value
                                     AddStringToStringArray(dim_box_value, dim_boxes_added)
                                     total_dim_boxes += 1
                                 End If
@@ -606,7 +606,7 @@ Partial Module Module1
     ''' itself untouched. A 10 by 5 rectangle rotated 90 degrees reports 10 by 5 instead of its 5 by
     ''' 10 bounding box.
     ''' </summary>
-    Public Sub GetVDObjecSize(ByRef vd_rect As Object, _
+    Public Sub GetVDObjectSize(ByRef vd_rect As Object, _
                                             ByRef ret_width As Double, _
                                             ByRef ret_height As Double)
 
@@ -732,8 +732,8 @@ Partial Module Module1
 
         vertexes = GetVDRectRectangularCorners(vd_rect) 'i simulate the rectangle's actual corner grip points with the addition of the code above.  The actual grip point is a little whacky
 
-        Using tmp_line As New vdFigures.vdLine(vd_rect.Document), _
-              _tmp_line As New vdFigures.vdLine(vd_rect.Document)
+        Using cursor_line As New vdFigures.vdLine(vd_rect.Document), _
+              corner_line As New vdFigures.vdLine(vd_rect.Document)
 
             'back perpendicular from corner grip to cursor
 
@@ -743,14 +743,14 @@ Partial Module Module1
                 cursor_corner_radians = Globals.GetAngle(cursor_gpt, New gPoint(vertexes(2).x, vertexes(2).y))
             End If
 
-            With tmp_line
+            With cursor_line
                 .StartPoint = cursor_gpt
                 .EndPoint = New gPoint(cursor_gpt.x + 1.0, cursor_gpt.y)
                 .Rotate(.StartPoint, rotate_radians - (Math.PI / 2))
-                tmp_line.Update()
+                cursor_line.Update()
             End With
 
-            With _tmp_line
+            With corner_line
 
                 If grip_index = 1 Then
                     .StartPoint = vertexes(0)
@@ -761,13 +761,13 @@ Partial Module Module1
                 End If
 
                 .Rotate(.StartPoint, rotate_radians)
-                _tmp_line.Update()
+                corner_line.Update()
 
             End With
 
             ' VdIntExtendBoth treats both one-unit lines as unbounded, so their meeting point, the
             ' foot of the perpendicular from the cursor, is found even outside them.
-            tmp_line.IntersectWith(_tmp_line, VdConstInters.VdIntExtendBoth, intersect_gpts) 'get the intersection of tmp and _tmp line, it will be the point on the tmp_line where the cursor_gpt is perpendicular(90 degree angle) to
+            cursor_line.IntersectWith(corner_line, VdConstInters.VdIntExtendBoth, intersect_gpts) 'get the intersection of tmp and _tmp line, it will be the point on the cursor_line where the cursor_gpt is perpendicular(90 degree angle) to
 
             If intersect_gpts Is Nothing = True OrElse intersect_gpts.Count = 0 Then
 

@@ -222,7 +222,7 @@ Public Class FrmPDFPageSelect
 
     '----- Show the panel status
     SetPanelStatus(300, 50, Color.Black, Color.LightCyan, New Font("Microsoft Sans Serif", 11))
-    ShowPanelStaus(True, "Updating the display ...")
+    ShowPanelStatus(True, "Updating the display ...")
 
     '----- Find the correct page to draw
     page_id = PRV_PDF.DAFindPage(PRV_PDFId, PRV_RetPageNumber)
@@ -265,7 +265,7 @@ Public Class FrmPDFPageSelect
     End Using
 
     '----- Hide the panel status
-    ShowPanelStaus(False)
+    ShowPanelStatus(False)
   End Sub
   Private Sub ClearDisplay()
     If PicPDF.BackgroundImage IsNot Nothing Then PicPDF.BackgroundImage.Dispose()
@@ -348,7 +348,7 @@ Public Class FrmPDFPageSelect
 
     '----- Add a label for each page
     For page As Integer = 1 To PRV_RetPDFTotalPages
-      Dim mwith As Integer = 0
+      Dim page_label_width As Integer = 0
       ' Index 0 is never filled, so a page number is also its array index. The Tag repeats the
       ' number for the click handler.
       PRV_LabelPageNumbers(page) = New Label()
@@ -361,15 +361,15 @@ Public Class FrmPDFPageSelect
         ' Label width grows with the digit count (20/27/34/40) and labels sit edge to edge. With
         ' these widths, page 10 starts at 9*20 = 180.
         If page < 10 Then
-          mwith = 20
+          page_label_width = 20
         ElseIf page < 100 Then
-          mwith = 27
+          page_label_width = 27
         ElseIf page < 1000 Then
-          mwith = 34
+          page_label_width = 34
         Else
-          mwith = 40
+          page_label_width = 40
         End If
-        label_size = New Size(mwith, 30)
+        label_size = New Size(page_label_width, 30)
         .Size = label_size
         .Location = New Point(total_width, 0)
         PanelPageNumbersInnerContainer.Controls.Add(PRV_LabelPageNumbers(page))
@@ -377,7 +377,7 @@ Public Class FrmPDFPageSelect
         AddHandler PRV_LabelPageNumbers(page).MouseEnter, AddressOf LabelPageNumber_MouseEnter
         AddHandler PRV_LabelPageNumbers(page).MouseLeave, AddressOf LabelPageNumber_MouseLeave
 
-        total_width += mwith
+        total_width += page_label_width
       End With
     Next
   End Sub
@@ -393,7 +393,7 @@ Public Class FrmPDFPageSelect
 
     End Try
   End Sub
-  Private Sub ResetAllLabelPageNumberHightlights()
+  Private Sub ResetAllLabelPageNumberHighlights()
     '----- Reset all the page number labels to their default colors
     For count = 1 To PRV_LabelPageNumbers.GetUpperBound(0)
       SetLabelPageNumberBackcolor(count, False)
@@ -413,7 +413,7 @@ Public Class FrmPDFPageSelect
     PRV_RetPageNumber = Val(sender.tag)
 
     '----- Reset the background color of all page number to default
-    ResetAllLabelPageNumberHightlights()
+    ResetAllLabelPageNumberHighlights()
 
     '----- Set the border for this object
     PRV_LabelPageNumbers(PRV_RetPageNumber).BorderStyle = BorderStyle.FixedSingle
@@ -443,7 +443,7 @@ Public Class FrmPDFPageSelect
 #Region "Screen Layout"
   Private Sub SetControlPositions()
     Dim pagenumber_container_width As Integer
-    Dim pagenumber_container_left As Integer
+    Dim outer_container_width As Integer
     Dim all_other_controls_width As Integer
 
     '----- Adjust the height of the PDF control based on visible controls
@@ -463,7 +463,7 @@ Public Class FrmPDFPageSelect
       PanelPageNumbersInnerContainer.Width = pagenumber_container_width
 
       '----- Width of the page number container
-      pagenumber_container_left = pagenumber_container_width
+      outer_container_width = pagenumber_container_width
 
       '----- Get the width all other controls
       all_other_controls_width = PanelEditingResolutionContainer.Width +
@@ -475,17 +475,17 @@ Public Class FrmPDFPageSelect
                                  100
 
       '----- Check if the inner conainer is too wide and needs limiting
-      If pagenumber_container_left > (Me.ClientSize.Width - all_other_controls_width) Then
+      If outer_container_width > (Me.ClientSize.Width - all_other_controls_width) Then
         ' Only the outer panel is clamped. The inner panel keeps the full width, and scrolling is
         ' done by moving its Left.
-        pagenumber_container_left = Me.ClientSize.Width - all_other_controls_width
+        outer_container_width = Me.ClientSize.Width - all_other_controls_width
       End If
 
       '----- Set the width of the outer page number container
-      PanelPageNumbersOuterContainer.Width = pagenumber_container_left
+      PanelPageNumbersOuterContainer.Width = outer_container_width
 
       '------ Add 8 for padding to the toolstrip's label when resizing
-      ToolStripLabelPageNumbers.Width = pagenumber_container_left + 8
+      ToolStripLabelPageNumbers.Width = outer_container_width + 8
 
       '----- Center the tool bar containing the pages button
       ToolStripPageNumbers.Location = New Point((Me.ClientSize.Width - ToolStripPageNumbers.Width) \ 2, PicPDF.Top + PicPDF.Height + 6)
@@ -537,7 +537,7 @@ Public Class FrmPDFPageSelect
       If text_font IsNot Nothing Then .Font = text_font
     End With
   End Sub
-  Private Sub ShowPanelStaus(ByVal show_type As Boolean, Optional panel_text As String = "", Optional x_ofs As Integer = Nothing, Optional y_ofs As Integer = Nothing)
+  Private Sub ShowPanelStatus(ByVal show_type As Boolean, Optional panel_text As String = "", Optional x_ofs As Integer = Nothing, Optional y_ofs As Integer = Nothing)
     If show_type = True Then
       UpdatePanelStatusPosition(x_ofs, y_ofs)
       LabelStatus.Text = panel_text
@@ -571,42 +571,42 @@ Public Class FrmPDFPageSelect
 
     '----- Show the panel status
     SetPanelStatus(300, 50, Color.Black, Color.LightCyan, New Font("Microsoft Sans Serif", 11))
-    ShowPanelStaus(True, "Exporting the PDF page ...")
+    ShowPanelStatus(True, "Exporting the PDF page ...")
     ' DoEvents lets the status panel paint before the export, which can block for a while.
     Application.DoEvents()
 
     '----- Get a PDF object
     new_pdf = New PDFLibrary()
     If new_pdf Is Nothing Then
-      ShowPanelStaus(False)
+      ShowPanelStatus(False)
       Return ("Unable to create PDF object.")
     End If
 
     If (new_pdf.UnlockKey("YOUR_PDF_LIBRARY_UNLOCK_KEY") <> 1) Then
-      ShowPanelStaus(False)
+      ShowPanelStatus(False)
       Return ("Invalid PDF unlock key.")
     End If
 
     '----- Open the PDF file
-    Dim open_pdf_file = new_pdf.DAOpenFileReadOnly(source_filepath, "")
-    If (open_pdf_file = 0) Then
-      ShowPanelStaus(False)
+    Dim export_pdf_id = new_pdf.DAOpenFileReadOnly(source_filepath, "")
+    If (export_pdf_id = 0) Then
+      ShowPanelStatus(False)
       Return ("Invalid PDF Id.")
     End If
 
     '----- Save the total page number
-    Dim total_pages = new_pdf.DAGetPageCount(open_pdf_file)
+    Dim total_pages = new_pdf.DAGetPageCount(export_pdf_id)
     Dim page_id As Integer
 
     Try
 
       '----- Find the correct page to export
-      page_id = new_pdf.DAFindPage(open_pdf_file, page_number)
+      page_id = new_pdf.DAFindPage(export_pdf_id, page_number)
 
       Do
         '----- Try to export the original PDF
         Try
-          result = new_pdf.DARenderPageToFile(open_pdf_file, page_id, 1, dpi, temp_filepath)
+          result = new_pdf.DARenderPageToFile(export_pdf_id, page_id, 1, dpi, temp_filepath)
         Catch ex As Exception
           result = 0
         End Try
@@ -614,7 +614,7 @@ Public Class FrmPDFPageSelect
         '----- Check the result
         If result <> 1 Then
           SetPanelStatus(450, 90, Color.Black, Color.LightCyan, New Font("Microsoft Sans Serif", 11))
-          ShowPanelStaus(True, "The DPI setting was too high and will need to be reduced." & vbCrLf & vbCrLf &
+          ShowPanelStatus(True, "The DPI setting was too high and will need to be reduced." & vbCrLf & vbCrLf &
                                                           "The largest DPI setting that can be used will automatically be detected, and then the PDF page will be exported ...")
           Application.DoEvents()
 
@@ -644,14 +644,14 @@ Public Class FrmPDFPageSelect
           ElseIf dpi > 72 Then
             dpi = 72
           Else
-            ShowPanelStaus(False)
+            ShowPanelStatus(False)
             Return ("The PDF page could not be exported.")
           End If
         End If
       Loop Until result = 1
 
       '----- Hide the panel
-      ShowPanelStaus(False)
+      ShowPanelStatus(False)
 
       '----- Set the return value
       ret_dpi = dpi
@@ -662,10 +662,10 @@ Public Class FrmPDFPageSelect
       End If
 
     Catch ex As Exception
-      ShowPanelStaus(False)
+      ShowPanelStatus(False)
       Return (ex.Message)
     Finally
-      new_pdf.DACloseFile(open_pdf_file)
+      new_pdf.DACloseFile(export_pdf_id)
     End Try
 
     Return ("")
@@ -677,19 +677,19 @@ Public Class FrmPDFPageSelect
   ''' the left edge, and 0 when it is fully visible.
   ''' </summary>
   Private Function IsPageNumberHidden(page_number As Integer) As Integer
-    Dim file_left As Integer
-    Dim file_right As Integer
+    Dim label_left As Integer
+    Dim label_right As Integer
     Dim ret_value As Integer = 0
 
     '----- Determine the edges of the requested label
-    file_left = PRV_LabelPageNumbers(page_number).Left
-    file_right = PRV_LabelPageNumbers(page_number).Left + PRV_LabelPageNumbers(page_number).Width
+    label_left = PRV_LabelPageNumbers(page_number).Left
+    label_right = PRV_LabelPageNumbers(page_number).Left + PRV_LabelPageNumbers(page_number).Width
 
     '-----Decision to return the full pixels hidden, or zero for visible
-    If (file_right + PanelPageNumbersInnerContainer.Left) > PanelPageNumbersOuterContainer.Width Then
-      ret_value = file_right + PanelPageNumbersInnerContainer.Left - PanelPageNumbersOuterContainer.Width
-    ElseIf (file_left + PanelPageNumbersInnerContainer.Left) < 0 Then
-      ret_value = file_left + PanelPageNumbersInnerContainer.Left
+    If (label_right + PanelPageNumbersInnerContainer.Left) > PanelPageNumbersOuterContainer.Width Then
+      ret_value = label_right + PanelPageNumbersInnerContainer.Left - PanelPageNumbersOuterContainer.Width
+    ElseIf (label_left + PanelPageNumbersInnerContainer.Left) < 0 Then
+      ret_value = label_left + PanelPageNumbersInnerContainer.Left
     End If
 
     Return ret_value
