@@ -680,7 +680,7 @@ end_it:
                         ' thawed below, so selections and extents in this pass work on that
                         ' category's entities.
                         .Layers(i).Frozen = True
-                        CType(.Layers(i), vdObjects.vdPrimary).Update()
+                        .Layers(i).Update()
                     Next i
 
                     'Turn general layer on.
@@ -691,7 +691,7 @@ end_it:
                     ' layer throws here. The conversion then ends through the Catch block with -1.
                     .Layers.FindName(layer_name).Frozen = False
                     .Layers.FindName(layer_name).Lock = False
-                    CType(.Layers.FindName(layer_name), vdObjects.vdPrimary).Update()
+                    .Layers.FindName(layer_name).Update()
 
                     'Turn paper layer on.
                     Call WriteToLog("            - Turn paper layer on")
@@ -699,7 +699,7 @@ end_it:
                     Call WriteToLog("                  - " & layer_name)
                     .Layers.FindName(layer_name).Frozen = False
                     .Layers.FindName(layer_name).Lock = False
-                    CType(.Layers.FindName(layer_name), vdObjects.vdPrimary).Update()
+                    .Layers.FindName(layer_name).Update()
 
                     If (cat_type = 1) Then
                         Call WriteToLog("            - Turn CAT_floor layers on")
@@ -709,7 +709,7 @@ end_it:
                             Call WriteToLog("                  - " & temp_vdlayer.Name)
                             temp_vdlayer.Frozen = False
                             temp_vdlayer.Lock = False
-                            CType(temp_vdlayer, vdObjects.vdPrimary).Update()
+                            temp_vdlayer.Update()
                         End If
 
                         temp_vdlayer = .Layers.FindName(GetLayerNameForCategoryType(1, 1, ""))
@@ -717,35 +717,35 @@ end_it:
                             Call WriteToLog("                  - " & temp_vdlayer.Name)
                             temp_vdlayer.Frozen = False
                             temp_vdlayer.Lock = False
-                            CType(temp_vdlayer, vdObjects.vdPrimary).Update()
+                            temp_vdlayer.Update()
                         End If
                         temp_vdlayer = .Layers.FindName(GetLayerNameForCategoryType(1, 2, ""))
                         If (Not (temp_vdlayer Is Nothing)) Then
                             Call WriteToLog("                  - " & temp_vdlayer.Name)
                             temp_vdlayer.Frozen = False
                             temp_vdlayer.Lock = False
-                            CType(temp_vdlayer, vdObjects.vdPrimary).Update()
+                            temp_vdlayer.Update()
                         End If
                         temp_vdlayer = .Layers.FindName(GetLayerNameForCategoryType(1, 3, ""))
                         If (Not (temp_vdlayer Is Nothing)) Then
                             Call WriteToLog("                  - " & temp_vdlayer.Name)
                             temp_vdlayer.Frozen = False
                             temp_vdlayer.Lock = False
-                            CType(temp_vdlayer, vdObjects.vdPrimary).Update()
+                            temp_vdlayer.Update()
                         End If
                         temp_vdlayer = .Layers.FindName(GetLayerNameForCategoryType(1, 4, ""))
                         If (Not (temp_vdlayer Is Nothing)) Then
                             Call WriteToLog("                  - " & temp_vdlayer.Name)
                             temp_vdlayer.Frozen = False
                             temp_vdlayer.Lock = False
-                            CType(temp_vdlayer, vdObjects.vdPrimary).Update()
+                            temp_vdlayer.Update()
                         End If
                         temp_vdlayer = .Layers.FindName(GetLayerNameForCategoryType(1, 5, ""))
                         If (Not (temp_vdlayer Is Nothing)) Then
                             Call WriteToLog("                  - " & temp_vdlayer.Name)
                             temp_vdlayer.Frozen = False
                             temp_vdlayer.Lock = False
-                            CType(temp_vdlayer, vdObjects.vdPrimary).Update()
+                            temp_vdlayer.Update()
                         End If
                     End If
 
@@ -860,12 +860,12 @@ end_it:
                                 If (pass_index = 1) Then
                                     'Step 1: Select everything crossing the page so that we dont cut off
                                     '        any objects touching a page bottom, left, etc.
-                                    temp_selection_set.Select(CType(1, VectorDraw.Render.RenderSelect.SelectingMode), page_points)
+                                    temp_selection_set.Select(VectorDraw.Render.RenderSelect.SelectingMode.CrossingWindowRectangle, page_points)
                                     Call AddSelectionSetHandlesToArray(temp_selection_set, handle_array, True, False)
                                     Call WriteToLog("            - Pass #1 Entities found: " & temp_selection_set.Count)
                                 ElseIf (pass_index = 2) Then
                                     'Step 2: Same as step 1, but excluded previously selected objects.
-                                    temp_selection_set.Select(CType(2, VectorDraw.Render.RenderSelect.SelectingMode), page_points)
+                                    temp_selection_set.Select(VectorDraw.Render.RenderSelect.SelectingMode.WindowRectangle, page_points)
                                     Call RemoveSelectionSetItemsUsingHandleArray(temp_selection_set, handle_array)
                                     Call AddSelectionSetHandlesToArray(temp_selection_set, handle_array, True, False)
                                     Call WriteToLog("            - Pass #2 Entities found: " & temp_selection_set.Count)
@@ -880,7 +880,7 @@ end_it:
                                     ' each page, so later pages are unaffected.
                                     page_points = area_points
 
-                                    temp_selection_set.Select(CType(2, VectorDraw.Render.RenderSelect.SelectingMode), page_points)
+                                    temp_selection_set.Select(VectorDraw.Render.RenderSelect.SelectingMode.WindowRectangle, page_points)
                                     Call RemoveSelectionSetItemsUsingHandleArray(temp_selection_set, handle_array)
                                     Call AddSelectionSetHandlesToArray(temp_selection_set, handle_array, True, False)
                                     Call WriteToLog("            - Pass #" & pass_index & " Entities found: " & temp_selection_set.Count)
@@ -892,7 +892,7 @@ end_it:
                                     ' "BACKGROUNDIMAGE_" (compared case-insensitively) and the
                                     ' VDIMAGE type name. Every other entity only gets its layer
                                     ' changed.
-                                    If (Left(CType(temp_selection_set(counter2), vdObjects.vdPrimary).Label, 16).ToUpper = "BACKGROUNDIMAGE_" AndAlso CType(temp_selection_set(counter2), vdObjects.vdBaseObject)._TypeName.ToUpper = "VDIMAGE") Then
+                                    If (Left(temp_selection_set(counter2).Label, 16).ToUpper = "BACKGROUNDIMAGE_" AndAlso temp_selection_set(counter2)._TypeName.ToUpper = "VDIMAGE") Then
                                         Call WriteToLog("            - Background image found")
                                         vdimage = temp_selection_set(counter2)
                                         'Create capture data files.
@@ -966,7 +966,7 @@ end_it:
                                                 ' temp_filename is that file.
                                                 temp_filename = Path.Combine(Path.GetTempPath(), Path.GetTempFileName())
                                                 Call WriteToLog("                  - Save image: " & temp_filename)
-                                                .Image.Save(temp_filename, CType(1, VectorDraw.Render.RasterImageType))
+                                                .Image.Save(temp_filename, VectorDraw.Render.RasterImageType.Jpeg)
 
                                                 Call WriteToLog("                  - Begin CreateTilesFromImage")
                                                 Call SetProgressbarText("Converting " & GetLayerNameForCategoryType(cat_type, 0, "") & " page " & page_index & " of " & UBound(page_boundaries) & ": Rebuilding the background image ...")
@@ -1034,7 +1034,7 @@ continue_pagecount:
                         If (Not (temp_vdlayer Is Nothing)) Then
                             temp_vdlayer.Frozen = old_layerfrozen_array(i)
                             temp_vdlayer.Lock = old_layerlock_array(i)
-                            CType(temp_vdlayer, vdObjects.vdPrimary).Update()
+                            temp_vdlayer.Update()
                             temp_vdlayer = Nothing
                         End If
                     Next i
@@ -1105,7 +1105,7 @@ continue_pagecount:
                     If (Not (temp_vdlayer Is Nothing)) Then
                         temp_vdlayer.Frozen = old_layerfrozen_array(i)
                         temp_vdlayer.Lock = old_layerlock_array(i)
-                        CType(temp_vdlayer, vdObjects.vdPrimary).Update()
+                        temp_vdlayer.Update()
                         temp_vdlayer = Nothing
                     End If
                 Next i
@@ -1150,12 +1150,11 @@ end_it:
     ''' </summary>
     Public Function ReadPageInfoProperties(ByVal pageinfo_id As String, ByRef ret_pageinfo As V4_PageInformationType) As Integer
         Dim temp_page As vdFigures.vdRect
-        Dim new_pageinfo As New V4_PageInformationType(True)
         ' A missing property makes FindName return Nothing. The following PropValue access fails
         ' and Resume Next skips that assignment, leaving the field at its default.
         On Error Resume Next
 
-        ret_pageinfo = new_pageinfo
+        ret_pageinfo = New V4_PageInformationType(True)
 
         Dim xprop As vdObjects.vdXProperty
         temp_page = GetMainPropertyObject(FrmMain.VDMain.BaseControl, UCase(Trim(pageinfo_id)), 0)
@@ -1255,7 +1254,7 @@ end_it:
                 ' The layer name is compared case-insensitively, but the label prefixes below are
                 ' case-sensitive.
                 If (figure.Layer.Name.ToUpper = GetLayerNameForCategoryType(cat_type, 0, "PAPER").ToUpper) Then
-                    If (Left(CType(figure, vdObjects.vdPrimary).Label, 6) = "PAPER_") Then
+                    If (Left(figure.Label, 6) = "PAPER_") Then
                         index = index + 1
                         ReDim Preserve ret_pageboundaries(index)
                         Dim tempbox As Box = figure.BoundingBox
@@ -1266,7 +1265,7 @@ end_it:
                         ret_pageobjects(index2) = figure
 
                         Call WriteToLog("            - Paper: " & Math.Round(tempbox.Left, 2) & ", " & Math.Round(tempbox.Bottom, 2) & ", " & Math.Round(tempbox.Right, 2) & ", " & Math.Round(tempbox.Top, 2))
-                    ElseIf (Left(CType(figure, vdObjects.vdPrimary).Label, 14) = "PAPERWORKRECT_") Then
+                    ElseIf (Left(figure.Label, 14) = "PAPERWORKRECT_") Then
                         ' Work rects are collected only so they can be removed later. They do not
                         ' define a page.
                         index2 = index2 + 1
@@ -1313,7 +1312,7 @@ end_it:
             'Add paper rect.
             o_paper = New vdFigures.vdRect(active_document, New gPoint(0.0, 0.0), new_width, new_height, 0)
             o_paper.Layer = .Layers.FindName(layer_name)
-            CType(o_paper, vdObjects.vdPrimary).Label = "PAPER_" & page_id
+            o_paper.Label = "PAPER_" & page_id
             With o_paper
                 .Update()
 
@@ -1324,45 +1323,44 @@ end_it:
                 .LineType = paper_linetypes.Solid
                 .Update()
 
-                CType(o_paper, vdObjects.vdPrimary).XProperties.AddItem("LastPageScale", "0")
-                CType(o_paper, vdObjects.vdPrimary).XProperties.AddItem("LastPageX", "0")
-                CType(o_paper, vdObjects.vdPrimary).XProperties.AddItem("LastPageY", "0")
-                CType(o_paper, vdObjects.vdPrimary).XProperties.AddItem("BackgroundImageVisible", "1")
+                o_paper.XProperties.AddItem("LastPageScale", "0")
+                o_paper.XProperties.AddItem("LastPageX", "0")
+                o_paper.XProperties.AddItem("LastPageY", "0")
+                o_paper.XProperties.AddItem("BackgroundImageVisible", "1")
 
-                CType(o_paper, vdObjects.vdPrimary).XProperties.AddItem("PageName", Trim(page_name))
+                o_paper.XProperties.AddItem("PageName", Trim(page_name))
 
                 ' The scale ratio is stored as a point, with x holding the left value and y the
                 ' right value.
-                Dim pnt As gPoint = New gPoint(scaleratio_left, scaleratio_right, 0)
-                CType(o_paper, vdObjects.vdPrimary).XProperties.Add("ScaleRatio", pnt)
+                o_paper.XProperties.Add("ScaleRatio", New gPoint(scaleratio_left, scaleratio_right, 0))
 
                 'Set version 5 category print setup.
                 Call SetCategoryPagePrinterInfo(o_paper, printer_info)
 
-                CType(o_paper, vdObjects.vdPrimary).XProperties.AddItem("PaperName", Trim(paper_info.Name))
+                o_paper.XProperties.AddItem("PaperName", Trim(paper_info.Name))
                 ' CStr formats with the current culture, so these values carry that culture's
                 ' decimal separator.
-                CType(o_paper, vdObjects.vdPrimary).XProperties.AddItem("PaperWidth", CStr(paper_info.width))
-                CType(o_paper, vdObjects.vdPrimary).XProperties.AddItem("PaperHeight", CStr(paper_info.height))
-                CType(o_paper, vdObjects.vdPrimary).XProperties.AddItem("PaperOrientation", CStr(paper_info.Orientation))
-                CType(o_paper, vdObjects.vdPrimary).XProperties.AddItem("PaperMarginLeft", CStr(paper_info.MarginLeft))
-                CType(o_paper, vdObjects.vdPrimary).XProperties.AddItem("PaperMarginRight", CStr(paper_info.MarginRight))
-                CType(o_paper, vdObjects.vdPrimary).XProperties.AddItem("PaperMarginTop", CStr(paper_info.MarginTop))
-                CType(o_paper, vdObjects.vdPrimary).XProperties.AddItem("PaperMarginBottom", CStr(paper_info.MarginBottom))
+                o_paper.XProperties.AddItem("PaperWidth", CStr(paper_info.width))
+                o_paper.XProperties.AddItem("PaperHeight", CStr(paper_info.height))
+                o_paper.XProperties.AddItem("PaperOrientation", CStr(paper_info.Orientation))
+                o_paper.XProperties.AddItem("PaperMarginLeft", CStr(paper_info.MarginLeft))
+                o_paper.XProperties.AddItem("PaperMarginRight", CStr(paper_info.MarginRight))
+                o_paper.XProperties.AddItem("PaperMarginTop", CStr(paper_info.MarginTop))
+                o_paper.XProperties.AddItem("PaperMarginBottom", CStr(paper_info.MarginBottom))
 
                 'Init ruler points.
-                CType(o_paper, vdObjects.vdPrimary).XProperties.AddItem("PageRulerURLString", GetDefaultRulerURLString(0))
-                CType(o_paper, vdObjects.vdPrimary).XProperties.AddItem("PageRulerLabelString", "")
-                CType(o_paper, vdObjects.vdPrimary).XProperties.AddItem("PageRulerPositionX", "0")
-                CType(o_paper, vdObjects.vdPrimary).XProperties.AddItem("PageRulerPositionY", "0")
-                CType(o_paper, vdObjects.vdPrimary).XProperties.AddItem("FloorPlanRulerURLString", GetDefaultRulerURLString(1))
-                CType(o_paper, vdObjects.vdPrimary).XProperties.AddItem("FloorPlanRulerLabelString", "")
-                CType(o_paper, vdObjects.vdPrimary).XProperties.AddItem("FloorPlanRulerPositionX", "0")
-                CType(o_paper, vdObjects.vdPrimary).XProperties.AddItem("FloorPlanRulerPositionY", "0")
+                o_paper.XProperties.AddItem("PageRulerURLString", GetDefaultRulerURLString(RULERTYPE_page))
+                o_paper.XProperties.AddItem("PageRulerLabelString", "")
+                o_paper.XProperties.AddItem("PageRulerPositionX", "0")
+                o_paper.XProperties.AddItem("PageRulerPositionY", "0")
+                o_paper.XProperties.AddItem("FloorPlanRulerURLString", GetDefaultRulerURLString(RULERTYPE_floorplan))
+                o_paper.XProperties.AddItem("FloorPlanRulerLabelString", "")
+                o_paper.XProperties.AddItem("FloorPlanRulerPositionX", "0")
+                o_paper.XProperties.AddItem("FloorPlanRulerPositionY", "0")
 
                 'Init ruler information.
-                CType(o_paper, vdObjects.vdPrimary).XProperties.AddItem("RulerType", CStr(RULERTYPE_floorplan))
-                CType(o_paper, vdObjects.vdPrimary).XProperties.AddItem("RulerVisible", "1")
+                o_paper.XProperties.AddItem("RulerType", CStr(RULERTYPE_floorplan))
+                o_paper.XProperties.AddItem("RulerVisible", "1")
                 .Update()
             End With
             .ActiveLayOut.Entities.Add(o_paper)
@@ -1372,7 +1370,7 @@ end_it:
             o_paper.Layer = .Layers.FindName(layer_name)
             ' Example: an 8.5 x 11 page with left and right margins of 0.5, top 1 and bottom 0.75
             ' gives a work rect at (0.5, 1) that is 7.5 wide and 9.25 high.
-            CType(o_paper, vdObjects.vdPrimary).Label = "PAPERWORKRECT_" & page_id
+            o_paper.Label = "PAPERWORKRECT_" & page_id
             With o_paper
                 .Update()
 
@@ -1561,7 +1559,7 @@ end_it:
     Public Function GetDefaultRulerURLString(ByVal ruler_index As Integer) As String
         Dim ret_str As String
 
-        If ruler_index = 0 Then
+        If ruler_index = RULERTYPE_page Then
             '(
             '[0] - Unique ConvertGroupID used for MeasurementType assignment purposes. - STRING
             '[1] - IsVector: L(0)/M(1)/S(2)/M1(3)/M2(4) - LONG
@@ -2127,13 +2125,10 @@ end_it:
                 Dim temp_str As String = ""
                 Dim temp_file As String = ""
                 Dim temp_folder As String = ""
-                Dim temp_result As Integer = 0
 
                 ' CInt of a Boolean gives -1 for True. Any nonzero err_level, including a positive
                 ' step count, is therefore written as Result:-1, and 0 as Result:0.
-                temp_result = CInt(err_level <> 0)
-
-                temp_str = "Result:" & temp_result & vbCrLf
+                temp_str = "Result:" & CInt(err_level <> 0) & vbCrLf
                 temp_str = temp_str & "ResultMsg:" & error_string & vbCrLf
 
                 'Write file names.
@@ -2184,7 +2179,7 @@ end_it:
                     Call SetProgressbarText("Updating all images ...")
 
                     For counter = 0 To .Count - 1
-                        If CType(.Item(counter), vdObjects.vdBaseObject)._TypeName.ToUpper = "VDIMAGE" Then
+                        If .Item(counter)._TypeName.ToUpper = "VDIMAGE" Then
                             vdimage = .Item(counter)
 
                             If (vdimage.ImageDefinition Is Nothing) Then
@@ -2202,7 +2197,7 @@ end_it:
                 For counter2 = 0 To .Count - 1
                     If (convertprocess_type = CONVERTPROCESS_convert) Then
                         For counter = 0 To .Item(counter2).Entities.Count - 1
-                            If CType(.Item(counter2).Entities.Item(counter), vdObjects.vdBaseObject)._TypeName.ToUpper = "VDIMAGE" Then
+                            If .Item(counter2).Entities.Item(counter)._TypeName.ToUpper = "VDIMAGE" Then
                                 vdimage = .Item(counter2).Entities.Item(counter)
 
                                 If (vdimage.ImageDefinition Is Nothing) Then

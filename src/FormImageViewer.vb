@@ -99,7 +99,7 @@ Public Class FormImageViewer
             If new_size.Width < Me.MinimumSize.Width Then new_size.Width = Me.MinimumSize.Width
             If new_size.Height < Me.MinimumSize.Height Then new_size.Height = Me.MinimumSize.Height
             Me.Size = new_size
-            If ini_File.GetInteger("Background Image Editor", "Image Selector Form Maximized", 0, "") = 2 Then
+            If ini_File.GetInteger("Background Image Editor", "Image Selector Form Maximized", 0, "") = FormWindowState.Maximized Then
                 Me.WindowState = FormWindowState.Maximized
             End If
 

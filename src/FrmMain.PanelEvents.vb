@@ -875,7 +875,7 @@ Partial Public Class FrmMain
 
         ' Enter moves focus along instead of being typed into the box. Marking it handled stops
         ' the key from reaching the text box.
-        If (Asc(e.KeyChar) = Asc(Chr(13))) Then
+        If (e.KeyChar = ControlChars.Cr) Then
 
             e.Handled = True
             txtMarginVertical.Focus()
@@ -886,7 +886,7 @@ Partial Public Class FrmMain
 
     Private Sub TxtMarginVertical_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtMarginVertical.KeyPress
 
-        If (Asc(e.KeyChar) = Asc(Chr(13))) Then
+        If (e.KeyChar = ControlChars.Cr) Then
 
             e.Handled = True
             If (VDMain.Enabled = True) Then

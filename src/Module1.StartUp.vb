@@ -81,7 +81,7 @@ Partial Module Module1
                     error_message = "A project path was not specified."
                     iniFileResults.WriteString("ERROR", "Text", error_message, "")
                     If GLB_ShowErrorMsg Then
-                        MsgBox(error_message, vbOKOnly + vbInformation, "" & GLB_AppCaption & " Error")
+                        MsgBox(error_message, vbOKOnly + vbInformation, GLB_AppCaption & " Error")
                     End If
                     FrmMain.Close()
                     Exit Sub
@@ -90,7 +90,7 @@ Partial Module Module1
                     error_message = "The project specified could not be found."
                     iniFileResults.WriteString("ERROR", "Text", error_message, "")
                     If GLB_ShowErrorMsg Then
-                        MsgBox(error_message, vbOKOnly + vbInformation, "" & GLB_AppCaption & " Error")
+                        MsgBox(error_message, vbOKOnly + vbInformation, GLB_AppCaption & " Error")
                     End If
                     FrmMain.Close()
                     Exit Sub
@@ -130,7 +130,7 @@ Partial Module Module1
                         error_message = "There was a problem loading the project into the editor."
                         iniFileResults.WriteString("ERROR", "Text", error_message, "")
                         If GLB_ShowErrorMsg Then
-                            MsgBox(error_message, vbOKOnly + vbInformation, "" & GLB_AppCaption & " Error")
+                            MsgBox(error_message, vbOKOnly + vbInformation, GLB_AppCaption & " Error")
                         End If
                         FrmMain.Close()
                         Exit Sub
@@ -163,9 +163,9 @@ Partial Module Module1
                 ' "FLOORPLAN_PAPER_3".
                 If GLB_PaperObject Is Nothing Then
                     error_message = "The paper object could not be found in the project file."
-                    iniFileResults.WriteString("ERROR", "Text", "" & error_message, "")
+                    iniFileResults.WriteString("ERROR", "Text", error_message, "")
                     If GLB_ShowErrorMsg Then
-                        MsgBox(error_message & vbNewLine & vbNewLine & "Error Code: " & GetLayerNameForCategoryType(1, 0, "PAPER_" & GLB_PageId), vbOKOnly + vbInformation, "" & GLB_AppCaption & " Error")
+                        MsgBox(error_message & vbNewLine & vbNewLine & "Error Code: " & GetLayerNameForCategoryType(1, 0, "PAPER_" & GLB_PageId), vbOKOnly + vbInformation, GLB_AppCaption & " Error")
                     End If
                     FrmMain.Close()
                     Exit Sub
@@ -173,9 +173,9 @@ Partial Module Module1
                 GLB_PaperWorkAreaObject = GetPaperObject(GLB_PageId, True)
                 If GLB_PaperWorkAreaObject Is Nothing Then
                     error_message = "The paper work area object could not be found in the project file."
-                    iniFileResults.WriteString("ERROR", "Text", "" & error_message, "")
+                    iniFileResults.WriteString("ERROR", "Text", error_message, "")
                     If GLB_ShowErrorMsg Then
-                        MsgBox(error_message, vbOKOnly + vbInformation, "" & GLB_AppCaption & " Error")
+                        MsgBox(error_message, vbOKOnly + vbInformation, GLB_AppCaption & " Error")
                     End If
                     FrmMain.Close()
                     Exit Sub
@@ -687,7 +687,6 @@ Partial Module Module1
 		With FrmMain
 			Dim ds_paperName As String = ""
 			Dim lngPaperIndex As Integer = 0
-			Dim strPaperName As String = ""
 			Dim ds_result As Integer = 0
 			' A paper width of zero or less leaves the size text empty, so the label reads just
 			' "Page Size: ".
@@ -701,9 +700,7 @@ Partial Module Module1
 					'Set fpl to what it is not meaning custom
 					ds_result = 40
 				End If
-				strPaperName = GetPaperInfoName(ds_result)
-
-				ds_paperName = strPaperName & " (" & GLB_PaperWidth & " x " & GLB_PaperHeight & ")"
+				ds_paperName = GetPaperInfoName(ds_result) & " (" & GLB_PaperWidth & " x " & GLB_PaperHeight & ")"
 			End If
 			.LabelImagePaper.Text = "Page Size: " & ds_paperName
 			.LabelImageFileName.Text = "File: " & GLB_SourceImagePath

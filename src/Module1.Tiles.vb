@@ -90,8 +90,7 @@ Partial Module Module1
             If Not IO.Directory.Exists(dat_folder) Then Return ""
 
             ' GetFiles takes the full list before any deletion starts.
-            Dim dat_files = System.IO.Directory.GetFiles(dat_folder, "*.dat")
-            For Each dat_path In dat_files
+            For Each dat_path In System.IO.Directory.GetFiles(dat_folder, "*.dat")
                 If ignore_name <> System.IO.Path.GetFileName(dat_path).Trim.ToUpper Then DeleteFile(dat_path)
                 ' Progress advances for every .dat file found, including the kept one.
                 IncrementProgressbar(1)
@@ -112,8 +111,7 @@ Partial Module Module1
             If dat_folder.Trim = "" Then Return "Tile path not specified."
             If Not IO.Directory.Exists(dat_folder) Then Return ""
 
-            Dim dat_files = System.IO.Directory.GetFiles(dat_folder, "*.dat")
-            For Each dat_path In dat_files
+            For Each dat_path In System.IO.Directory.GetFiles(dat_folder, "*.dat")
                 If ignore_name <> System.IO.Path.GetFileName(dat_path).Trim.ToUpper Then
                     ret_count += 1
                 End If

@@ -78,9 +78,7 @@ Partial Module Module1
                 Next
             Next
 
-            Dim tiles_data_file_path As String = Path.Combine(GLB_TilesPagePath, GLB_PageId & "_Tiles.dat")
-
-            Using sw As StreamWriter = New StreamWriter(tiles_data_file_path)
+            Using sw As StreamWriter = New StreamWriter(Path.Combine(GLB_TilesPagePath, GLB_PageId & "_Tiles.dat"))
 
                 Dim line_value As String = ""
                 ' The line order written here is the order ReadTilesDataFile reads back, one value
@@ -447,9 +445,9 @@ Partial Module Module1
 
                             Case 0 'object is not a sub-component of a vdtextbox figure
 
-                            Case 1 'object is sub-component of textbox figure and is the default line of text 
+                            Case ConvertProjectModule.MLTB_primary 'object is sub-component of textbox figure and is the default line of text 
 
-                                dim_box_value = CType(.Item(i), vdPrimaries.vdFigure).Handle.ToString
+                                dim_box_value = .Item(i).Handle.ToString
 
                             Case Else 'object is sub-component of a dimension box that has a leader line
 

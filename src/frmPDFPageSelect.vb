@@ -158,8 +158,7 @@ Public Class FrmPDFPageSelect
       PRV_PageNumberHighlightColor = Color.FromArgb(190, 220, 255)
 
       '----- Find all the pages (this causes the attachments to parse faster later)
-      Dim get_ttal_pages As Integer = PRV_PDF.DAGetPageCount(PRV_PDFId)
-      For i As Integer = 1 To get_ttal_pages
+      For i As Integer = 1 To PRV_PDF.DAGetPageCount(PRV_PDFId)
         PRV_PDF.DAFindPage(PRV_PDFId, i)
       Next
 
@@ -188,8 +187,8 @@ Public Class FrmPDFPageSelect
       Me.Text = "PDF Page Selection" & "    [ " & IO.Path.GetFileNameWithoutExtension(file_name) & " ]"
 
       '----- Set and resize the editor form to the last saved size
-      editor_width = ini_file.GetInteger("Background Image Editor", "PDF Page Selector Form Width", CInt("900"), "")
-      editor_height = ini_file.GetInteger("Background Image Editor", "PDF Page Selector Form Height", CInt("600"), "")
+      editor_width = ini_file.GetInteger("Background Image Editor", "PDF Page Selector Form Width", 900, "")
+      editor_height = ini_file.GetInteger("Background Image Editor", "PDF Page Selector Form Height", 600, "")
       mform_size = New Size(editor_width, editor_height)
 
       ' The saved size comes from the INI file and is clamped to MinimumSize, with 900x600 used
@@ -340,7 +339,6 @@ Public Class FrmPDFPageSelect
   Private Sub CreatePageNumbers()
     Dim label_width As Integer = 0
     Dim label_font As New Font("Microsoft Sans Serif", 11)
-    Dim label_size As New Size
     Dim total_width As Integer = 0
 
     '----- Redefine the array of page number labels sized based on the total pages
@@ -369,8 +367,7 @@ Public Class FrmPDFPageSelect
         Else
           page_label_width = 40
         End If
-        label_size = New Size(page_label_width, 30)
-        .Size = label_size
+        .Size = New Size(page_label_width, 30)
         .Location = New Point(total_width, 0)
         PanelPageNumbersInnerContainer.Controls.Add(PRV_LabelPageNumbers(page))
         AddHandler PRV_LabelPageNumbers(page).MouseClick, AddressOf LabelPageNumber_Click
