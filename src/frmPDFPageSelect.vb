@@ -111,10 +111,10 @@ Public Class FrmPDFPageSelect
 
     '----- Recenter the page numbers in the FastSelect toolstrip
     With PanelPageNumbersInnerContainer
-      ' IsPageNumberHidden returns a signed pixel count, so subtracting it scrolls either way. If
+      ' GetPageNumberHiddenPixels returns a signed pixel count, so subtracting it scrolls either way. If
       ' page 12's label ends at 300 while the inner panel's Left is 0 and the outer panel is 223
       ' wide, the result is 77 and Left becomes -77, which puts that label's right edge at 223.
-      .Left -= (IsPageNumberHidden(PRV_RetPageNumber))
+      .Left -= (GetPageNumberHiddenPixels(PRV_RetPageNumber))
     End With
   End Sub
   Private Sub ComboBoxEditingDPI_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBoxEditingDPI.SelectedIndexChanged
@@ -673,7 +673,7 @@ Public Class FrmPDFPageSelect
   ''' The result is positive when the label is hidden past the right edge, negative when hidden past
   ''' the left edge, and 0 when it is fully visible.
   ''' </summary>
-  Private Function IsPageNumberHidden(page_number As Integer) As Integer
+  Private Function GetPageNumberHiddenPixels(page_number As Integer) As Integer
     Dim label_left As Integer
     Dim label_right As Integer
     Dim ret_value As Integer = 0
